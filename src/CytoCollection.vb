@@ -1,6 +1,57 @@
 Imports System
 Imports System.Collections
 ''' <summary>
+''' One band of a cytoband file: fields(1) is the start, fields(2) the end and fields(3) the name,
+''' such as p36.33.
+''' </summary>
+Public Class Cytogenetic
+    Private gStart, gEnd As Integer
+    Private gName As String
+
+    Public Sub New(ByVal fields() As String)
+        gStart = CInt(fields(1))
+        gEnd = CInt(fields(2))
+        gName = fields(3)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the band as a box on the row at Offset.Y, placed like CCDS.Draw, and writes its name
+    ''' above the row when LabelPosition is set and below it otherwise, so that the names of
+    ''' neighbouring bands do not overwrite each other.
+    ''' </summary>
+    Public Sub Draw(ByVal g As Graphics, ByVal colour As Brush, ByVal scale As Single, ByVal Offset As Point, ByVal LabelPosition As Boolean)
+        Dim Band As Rectangle
+        Dim Length As Integer = CInt((gEnd - gStart) * scale)
+        Dim LabelFont As New Font(FontFamily.GenericSansSerif, 7, GraphicsUnit.Pixel)
+
+        If Length = 0 Then Length = 1
+        Band = New Rectangle(20 + CInt((gStart - Offset.X) * scale), Offset.Y, Length, 10)
+        g.FillRectangle(colour, Band)
+        g.DrawRectangle(Pens.Black, Band)
+        If LabelPosition Then
+            g.DrawString(gName, LabelFont, Brushes.Black, Band.X, Offset.Y - 9)
+        Else
+            g.DrawString(gName, LabelFont, Brushes.Black, Band.X, Offset.Y + 10)
+        End If
+    End Sub
+
+    Public ReadOnly Property StartOfRegion() As Integer
+        Get
+            Return gStart
+        End Get
+    End Property
+    Public ReadOnly Property EndOfRegion() As Integer
+        Get
+            Return gEnd
+        End Get
+    End Property
+    Public ReadOnly Property Name() As String
+        Get
+            Return gName
+        End Get
+    End Property
+End Class
+''' <summary>
 ''' Orders Cytogenetic items by StartOfRegion, and Nothing sorts before any item.
 ''' </summary>
 Public Class CytoSort

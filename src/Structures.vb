@@ -142,6 +142,53 @@ Public Class CCDS
     Private ExonSequences()() As Byte
     Private HasSequence As Boolean
 
+    ''' <summary>
+    ''' Reads one row of a CCDS file, with the columns in the order CCDSFields.Indices gives them.
+    ''' The exons come from the locations column, written like [925941-926012, 930154-930335].
+    ''' </summary>
+    Public Sub New(ByVal fields() As String, ByVal indices() As Integer)
+        ' X, Y and M are stored as 23, 24 and 25, the slots the loaders keep them in.
+        Select Case fields(indices(0)).ToUpper
+            Case "X"
+                gChromosome = 23
+            Case "Y"
+                gChromosome = 24
+            Case "M"
+                gChromosome = 25
+            Case Else
+                gChromosome = CInt(fields(indices(0)))
+        End Select
+        gCCDSStart = CInt(fields(indices(1)))
+        gCCDSEnd = CInt(fields(indices(2)))
+        gName = fields(indices(3))
+        gGeneID = fields(indices(4))
+        gCCDS_ID = fields(indices(5))
+        gstrand = (fields(indices(6)) = "+")
+        Dim exons() As String = fields(indices(7)).Trim("["c, "]"c).Split(","c)
+        ReDim gCCDSLocation(exons.GetUpperBound(0))
+        For i As Integer = 0 To exons.GetUpperBound(0)
+            Dim ends() As String = exons(i).Split("-"c)
+            gCCDSLocation(i) = New ProjectTypes.DNAFragment(CInt(ends(0)), CInt(ends(1)))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Merges two neighbouring records of one gene: the span covers both and the exons are those
+    ''' of both.
+    ''' </summary>
+    Public Sub New(ByVal newer As CCDS, ByVal kept As CCDS)
+        gChromosome = newer.gChromosome
+        gCCDSStart = Math.Min(newer.gCCDSStart, kept.gCCDSStart)
+        gCCDSEnd = Math.Max(newer.gCCDSEnd, kept.gCCDSEnd)
+        gName = newer.gName
+        gGeneID = newer.gGeneID
+        gCCDS_ID = newer.gCCDS_ID
+        gstrand = newer.gstrand
+        ReDim gCCDSLocation(kept.gCCDSLocation.Length + newer.gCCDSLocation.Length - 1)
+        kept.gCCDSLocation.CopyTo(gCCDSLocation, 0)
+        newer.gCCDSLocation.CopyTo(gCCDSLocation, kept.gCCDSLocation.Length)
+    End Sub
+
     Public Sub Draw(ByVal g As Graphics, ByVal colour As Brush, ByVal scale As Single, ByVal Offset As Point)
         Dim CCDS As Rectangle
         Dim Length, Start, PLength As Integer
@@ -298,3 +345,46 @@ Public Class CCDSSearchPlace
         Return 0
     End Function
 End Class
+Module Structures
+    ''' <summary>
+    ''' NotSet is zero, the default of an unset variable.
+    ''' </summary>
+    Public Enum ViewType
+        CNState = 1
+        Log2Ratio = 2
+        LOH = 3
+        SmoothSignal = 4
+        AlleleDifference = 5
+        NotSet = 0
+    End Enum
+
+    Public Structure Fields
+        Dim success As Boolean
+        Dim HasSNPs As Boolean
+        Dim probeset As Int32
+        Dim chromosome As Int32
+        Dim ChromosomePosition As Int32
+        Dim CNstate As Int32
+        Dim Log2Ratio As Int32
+        Dim SmoothSignal As Int32
+        Dim LOH As Int32
+        Dim AlleleDifference As Int32
+        Dim RSName As Int32
+
+        ''' <summary>
+        ''' Sets the value columns to -1, while success, HasSNPs, probeset, chromosome and
+        ''' ChromosomePosition keep their values.
+        ''' </summary>
+        Sub SetValues()
+
+            CNstate = -1
+            Log2Ratio = -1
+            SmoothSignal = -1
+            LOH = -1
+            AlleleDifference = -1
+            RSName = -1
+
+        End Sub
+
+    End Structure
+End Module
