@@ -191,7 +191,7 @@ Public Class CNViewerData
             line = sr.ReadLine()
             'count the lines per marker
             Dim fields() As String
-            While sr.Peek > 0
+            While line IsNot Nothing
                 fields = line.Split(vbTab)
                 If fields.GetUpperBound(0) >= chrIndex Then
                     Select Case fields(chrIndex)
@@ -225,7 +225,7 @@ Public Class CNViewerData
                 If line(0) <> "#"c Then Exit While
             End While
             line = sr.ReadLine()
-            While sr.Peek > 0
+            While line IsNot Nothing
                 fields = line.Split(vbTab)
                 If fields.GetUpperBound(0) >= chrIndex Then
                     Select Case fields(chrIndex)
