@@ -3039,8 +3039,10 @@ Public Class CNVViewerWindow
         Else
             ChromosomeDelimitArray = cboChromosome.SelectedIndex + 1
             Try
+                ' The span that ReDraw drew the selection with: chromosome 1's, or the shown one's.
                 Maximum = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
-                SetValues(MaxPosition, IntervalColum, CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition)
+                If chkFullSpan.Checked = False Then Maximum = CNVs(ChromosomeDelimitArray)(CNVs(ChromosomeDelimitArray).GetUpperBound(0)).ChromosomePosition
+                SetValues(MaxPosition, IntervalColum, Maximum)
                 If MouseDownHere > MouseUpHere Then
                     StartInterval = (MouseUpHere - 20) / IntervalColum
                     Endinterval = (MouseDownHere - 20) / IntervalColum
