@@ -63,10 +63,9 @@ Public Class ViewerRulesTests
     <Fact>
     Public Sub TheAnnotationLookupsHoldBothEndsOfAFeature()
         Dim main As CNViewerData = Family(annotated:=True)
-        Dim places() As Integer = {59999999, 60000000, 80000000, 80000001}
         ' GENEB, 60 to 80 Mb, and band p13, 30 to 125 Mb.
         Dim gene As CCDS = DirectCast(GetField(main, "CCDSMinimumSet"), CCDS()())(1)(1)
-        Assert.Equal({1, 0, 0, -1}, places.Select(Function(place) New CCDSSearchPlace().Compare(gene, place)))
+        Assert.Equal({1, 0, 0, -1}, {59999999, 60000000, 80000000, 80000001}.Select(Function(place) New CCDSSearchPlace().Compare(gene, place)))
         Dim band As Cytogenetic = DirectCast(GetField(main, "CytoBands"), Cytogenetic()())(1)(1)
         Assert.Equal({1, 0, 0, -1}, {29999999, 30000000, 125000000, 125000001}.Select(Function(place) New CytoSearchPlace().Compare(band, place)))
     End Sub

@@ -99,6 +99,7 @@ Public Class ViewerWindowTests
             Assert.False(Find(window, "chkSmoothSignal").Enabled)
         End Using
     End Sub
+
     <Fact>
     Public Sub TheDataOptionsChooseWhichMarkersArePlotted()
         Using window As CNVViewerWindow = Viewer(Family())
@@ -181,6 +182,7 @@ Public Class ViewerWindowTests
             Assert.Equal("Interval starts at 0 bp and ends at 180,000,000 bp", Find(window, "lblRegion").Text)
         End Using
     End Sub
+
     Private Shared Sub Hover(ByVal window As Form, ByVal atX As Integer, ByVal atY As Integer)
         Invoke(window, "p1_MouseMove", Plot(window), New MouseEventArgs(MouseButtons.None, 0, atX, atY, 0))
     End Sub
