@@ -7,6 +7,7 @@ Imports System.Collections
 Public Class Cytogenetic
     Private gStart, gEnd As Integer
     Private gName As String
+    Private Shared ReadOnly LabelFont As New Font(FontFamily.GenericSansSerif, 7, GraphicsUnit.Pixel)
 
     Public Sub New(ByVal fields() As String)
         gStart = CInt(fields(1))
@@ -22,7 +23,6 @@ Public Class Cytogenetic
     Public Sub Draw(ByVal g As Graphics, ByVal colour As Brush, ByVal scale As Single, ByVal Offset As Point, ByVal LabelPosition As Boolean)
         Dim Band As Rectangle
         Dim Length As Integer = CInt((gEnd - gStart) * scale)
-        Dim LabelFont As New Font(FontFamily.GenericSansSerif, 7, GraphicsUnit.Pixel)
 
         If Length = 0 Then Length = 1
         Band = New Rectangle(20 + CInt((gStart - Offset.X) * scale), Offset.Y, Length, 10)
