@@ -42,11 +42,14 @@ Friend Module Reach
     ''' Runs act while a timer answers each dialog it opens as a user would: the next path is chosen
     ''' (a folder in the tree, a file name typed in) and the dialog's button pressed, or Cancel where
     ''' the path is Nothing. Message boxes are read into Messages and closed with their button, and
-    ''' a viewer window is kept in Viewers and closed.
+    ''' a viewer window is kept in Viewers and closed. The button is pressed after the tick, so that
+    ''' the timer can close a message of the dialog's own; a dialog still open after its answer, or
+    ''' with no answer left, is cancelled and the test fails.
     ''' </summary>
     Sub Answering(ByVal act As Action, ByVal ParamArray paths() As String)
         Dim answers As New Queue(Of String)(paths)
         Dim timer As New Timer With {.Interval = 100}
+        Dim answered As Form = Nothing, pressing, stuck As Boolean
         Messages.Clear()
         Viewers.Clear()
         AddHandler timer.Tick, Sub()
@@ -57,14 +60,26 @@ Friend Module Reach
                                        ElseIf shown.GetType().Name = "MessageBoxForm" Then
                                            Messages.Add(CStr(GetField(shown, "msgbox_text")))
                                            DirectCast(GetField(shown, "buttons"), Button())(0).PerformClick()
-                                       ElseIf shown.GetType().Name = "DialogForm" AndAlso shown.Visible Then
-                                           Answer(shown, answers.Dequeue())
+                                       ElseIf shown.GetType().Name = "DialogForm" AndAlso shown.Visible AndAlso Not pressing Then
+                                           stuck = stuck OrElse shown Is answered OrElse answers.Count = 0
+                                           Dim reply As String = If(stuck, Nothing, answers.Dequeue())
+                                           answered = shown
+                                           pressing = True
+                                           shown.BeginInvoke(New MethodInvoker(Sub()
+                                                                                   Try
+                                                                                       Answer(shown, reply)
+                                                                                   Catch
+                                                                                       ' Left open, the dialog is cancelled at the next tick.
+                                                                                   End Try
+                                                                                   pressing = False
+                                                                               End Sub))
                                        End If
                                    Next
                                End Sub
         timer.Start()
         Try
             act()
+            Assert.False(stuck, "A dialog was still open after its answer, or had none: " & String.Join(" ", Messages))
         Finally
             timer.Dispose()
         End Try
