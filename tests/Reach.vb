@@ -17,6 +17,14 @@ Friend Module Reach
     ''' <summary>The viewer windows that the last Answering call saw open and closed.</summary>
     Friend Viewers As New List(Of CNVViewerWindow)
 
+    ''' <summary>
+    ''' Mono's file dialogs start in the desktop folder when the folder they remember is gone, and
+    ''' refuse every path while that is missing too, as in a new home folder: the tests give them one.
+    ''' </summary>
+    Sub New()
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", NewFolder())
+    End Sub
+
     Function GetField(ByVal target As Object, ByVal name As String) As Object
         Return target.GetType().GetField(name, AnyMember).GetValue(target)
     End Function
