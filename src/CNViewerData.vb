@@ -227,6 +227,7 @@ Public Class CNViewerData
             line = sr.ReadLine()
             While line IsNot Nothing
                 fields = line.Split(vbTab)
+                location = -1
                 If fields.GetUpperBound(0) >= chrIndex Then
                     Select Case fields(chrIndex)
                         Case "Y"
@@ -244,7 +245,9 @@ Public Class CNViewerData
                 End If
                 ' Probesets starting with CN become CNV objects and those starting with SN become
                 ' SNP objects. Count here is the total number of members.
-                If fields(probsetIndex).StartsWith("CN") Then
+                If location = -1 Then
+                    ' A row of no chromosome, X, Y or number: the count pass left it out too.
+                ElseIf fields(probsetIndex).StartsWith("CN") Then
                     CNVs(location)(temp(location) - 1) = New CNV(fields, Indexes, Count)
                 ElseIf fields(probsetIndex).StartsWith("SN") Then 'if it's a SNP
                     CNVs(location)(temp(location) - 1) = New SNP(fields, Indexes, Count)

@@ -142,6 +142,9 @@ Public Class MainWindowTests
     <Fact>
     Public Sub AnalyseReadsEveryIndividualAndReloadsOnlyAChangedGroup()
         Dim affected As String = Copied("affected"), unaffected As String = Copied("unaffected")
+        ' A row on chromosome MT, which the program does not show, after CN_0003 in aff1.txt.
+        Dim first As String = Path.Combine(affected, "aff1.txt")
+        IO.File.WriteAllLines(first, IO.File.ReadAllLines(first).SelectMany(Function(line) If(line.StartsWith("CN_0003"), {line, String.Join(Tab, "CN_0301", "MT", "3000", "2")}, {line})))
         Using main As New CNViewerData()
             Answering(Sub() Click(main, "btnAffecteds_Click"), affected)
             Answering(Sub() Click(main, "btnUnaffecteds_Click"), unaffected)
