@@ -16,7 +16,7 @@ Public Class CCDSFields
     Private TheFile As String
 
     ''' <summary>
-    ''' Reads only the first five lines and looks for the ten known column names in any of them. The
+    ''' Reads at most the first five lines and looks for the ten known column names in any of them. The
     ''' match ignores case because each line is lowercased first. A name found on a later line
     ''' replaces the index from an earlier one.
     ''' </summary>
@@ -33,6 +33,8 @@ Public Class CCDSFields
                 values(i) = CCDSReader.ReadLine()
             Next
             For i = 0 To values.GetUpperBound(0)
+                ' A file of fewer lines leaves the rest Nothing.
+                If values(i) Is Nothing Then Exit For
                 splitLine = values(i).ToLower.Split(ControlChars.Tab)
                 For j = 0 To splitLine.GetUpperBound(0)
                     If splitLine(j) = "#chromosome" Then

@@ -81,6 +81,11 @@ Public Class MainWindowTests
 
             Dim index() As ArrayCCDSPlace = DirectCast(GetField(main, "CCDSIndex"), ArrayCCDSPlace()())(1)
             Assert.Equal({"GENEA", "GENEA", "GENEB"}, index.Select(Function(place) place.Name))
+
+            ' A file of fewer than five lines: the header and two records.
+            Answering(Sub() Click(main, "btnGene_Click"), Written(IO.File.ReadAllLines(Path.Combine(Data, "ccds.txt")).Take(3).ToArray()))
+            Assert.Empty(Messages)
+            Assert.Equal(2, DirectCast(GetField(main, "CCDSData"), CCDS()())(1).Length)
         End Using
     End Sub
 
