@@ -419,7 +419,7 @@ Public Class CNVViewerWindow
         Select Case CurrentView
 
             Case ViewType.AlleleDifference
-                getLabels = New String() {" 4", " 2", " 0", "-2", "-4"}
+                getLabels = New String() {" 2", " 1", " 0", "-1", "-2"}
 
             Case ViewType.CNState
                 getLabels = New String() {" 4", " 3", " 2", " 1", " 0"}

@@ -89,6 +89,15 @@ Public Class ViewerWindowTests
             Assert.Equal(Red, Pixel(window, X(window, 2000000), 10 + height \ 2 - CInt(CSng(height / 8) * 0.6F)))
             toggle.PerformClick()
             Assert.Equal("CN State", Find(window, "GroupBox2").Text)
+
+            ' SNP_A-0001's allele difference of 1.6, on chromosome 1, between the lines labelled 2 and 1.
+            Combo(window, "cboChromosome").SelectedIndex = 0
+            Combo(window, "cboPrimaryView").SelectedIndex = 4
+            Dim labels() As String = DirectCast(Invoke(window, "getLabels", GetField(window, "ThisView")), String())
+            Dim lineY As Func(Of String, Integer) = Function(label) 10 + height * (Array.IndexOf(labels, label) + 1) \ 6
+            Dim pointY As Integer = 10 + height \ 2 - CInt(CSng(height / 6) * 1.6F)
+            Assert.Equal(Red, Pixel(window, X(window, 50000000), pointY))
+            Assert.InRange(pointY, lineY(" 2"), lineY(" 1"))
         End Using
 
         Dim file As String = Written(String.Join(vbTab, "ProbeSet", "Chromosome", "Position", "CNState", "Log2Ratio"), String.Join(vbTab, "CN_1", "1", "100", "2", "0.1"))
