@@ -32,7 +32,7 @@ Friend Module ProjectTypes
     Public Enum Feature
         NotSet = 0
         GeneForward = 3 ' Do not move these
-        GeneReverse = 3
+        GeneReverse = 4
     End Enum
 
     ' Define data structures
