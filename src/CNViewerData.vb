@@ -514,7 +514,8 @@ Public Class CNViewerData
                                                      CCDSMinimumSet, _
                                                      CCDSIndex, _
                                                      CytoBands)
-                CNVFinder.ShowDialog()
+                ' A viewer that found no data to show has closed itself already.
+                If Not CNVFinder.IsDisposed Then CNVFinder.ShowDialog()
             Catch ex As Exception
 
             End Try
