@@ -872,7 +872,8 @@ Public Class CNViewerData
     Private Sub GetCCDSData()
         ' Fills CCDSData in two passes: count rows per chromosome, size arrays exactly, then fill.
         ' Only rows whose match column reads identical and whose status column reads public,
-        ' ignoring case, are kept. Any failure is swallowed and leaves whatever was loaded so far.
+        ' ignoring case, are kept, and a row too short for those columns is skipped. Any failure is
+        ' swallowed and leaves whatever was loaded so far.
         Dim sr As IO.StreamReader
         Dim counts(25) As Integer
         Try
@@ -887,7 +888,7 @@ Public Class CNViewerData
             While sr.Peek > 0
                 fields = Nothing
                 fields = sr.ReadLine.Split(vbTab) 'field(9) is identical and 'reject_status'(13) is public
-                If fields(currentmatch).ToLower = "identical" AndAlso fields(publicIndex).ToLower = "public" Then
+                If fields.GetUpperBound(0) >= Math.Max(currentmatch, publicIndex) AndAlso fields(currentmatch).ToLower = "identical" AndAlso fields(publicIndex).ToLower = "public" Then
                     Try
                         Select Case fields(chrIndex).ToLower
                             Case "x"
@@ -927,7 +928,7 @@ Public Class CNViewerData
             While sr.Peek > 0
                 fields = Nothing
                 fields = sr.ReadLine.Split(vbTab)
-                If fields(currentmatch).ToLower = "identical" AndAlso fields(publicIndex).ToLower = "public" Then
+                If fields.GetUpperBound(0) >= Math.Max(currentmatch, publicIndex) AndAlso fields(currentmatch).ToLower = "identical" AndAlso fields(publicIndex).ToLower = "public" Then
                     Try
                         Select Case fields(chrIndex).ToLower
                             Case "x"
