@@ -2950,7 +2950,11 @@ Public Class CNVViewerWindow
                 gMouseDown.DrawLine(Pens.Red, MouseDownHere, 10, MouseDownHere, GlobalBTM.Height - 50)
                 gMouseDown.DrawLine(Pens.Red, thispoint, 10, thispoint, GlobalBTM.Height - 50)
             End If
+            gMouseDown.Dispose()
+            Dim Shown As Image = p1.Image
             p1.Image = Tempbtm
+            ' The clone that the last move showed is not used again; GlobalBTM is kept.
+            If Shown IsNot GlobalBTM Then Shown.Dispose()
         ElseIf HaveToDraw = Annotation.CCDS Then
             Imageheight = p1.Height
             ' The two 12 px bands match the CCDS rows drawn at p1.Height - 40 (forward) and
