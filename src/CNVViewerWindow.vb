@@ -556,7 +556,6 @@ Public Class CNVViewerWindow
         Dim Interval_Number As Integer
         Dim PanelOffset As Integer
         Dim PreviousPixel As Point
-        Dim StartAddPixel As Integer
         Dim StartPlace As Integer
         Dim ArrayCNState() As Integer
         Dim StartPointPlace As Integer
@@ -568,7 +567,6 @@ Public Class CNVViewerWindow
         ' passed to SetImageBoxes and the region label.
         If StartMbp = Integer.MinValue Then
             StartPointPlace = 0
-            StartAddPixel = 0
             StartMbp = 0
         Else
             ' BinarySearch returns the index on an exact hit and the bitwise complement of the
@@ -582,7 +580,6 @@ Public Class CNVViewerWindow
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
-            StartAddPixel = StartMbp
         End If
 
 
@@ -671,7 +668,7 @@ Public Class CNVViewerWindow
                             ' 0".
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -713,7 +710,7 @@ Public Class CNVViewerWindow
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -750,7 +747,7 @@ Public Class CNVViewerWindow
                         ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
 
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
 
                         'Draw the change point.
                         If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -800,7 +797,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -827,7 +824,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -853,7 +850,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -878,7 +875,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -901,7 +898,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -924,7 +921,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -968,7 +965,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -997,7 +994,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1026,7 +1023,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1054,7 +1051,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1084,7 +1081,7 @@ Public Class CNVViewerWindow
                         ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
 
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                         'Draw the change point.
 
                         If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1108,7 +1105,7 @@ Public Class CNVViewerWindow
 
                         ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                         'Draw the change point.
 
                         If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1160,7 +1157,6 @@ Public Class CNVViewerWindow
         Dim Interval_Number As Integer
         Dim PanelOffset As Integer
         Dim PreviousPixel As Point
-        Dim StartAddPixel As Integer
         Dim StartPlace As Integer
         Dim ArrayLog2Ratio() As Integer
         Dim StartPointPlace As Integer
@@ -1168,7 +1164,6 @@ Public Class CNVViewerWindow
 
         If StartMbp = Integer.MinValue Then
             StartPointPlace = 0
-            StartAddPixel = 0
             StartMbp = 0
         Else
             StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
@@ -1177,7 +1172,6 @@ Public Class CNVViewerWindow
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
-            StartAddPixel = StartMbp
         End If
         ' EndMbp is left as it is here; with the unzoomed value it is never read, because the
         ' unzoomed branch below ignores it.
@@ -1246,7 +1240,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1282,7 +1276,7 @@ Public Class CNVViewerWindow
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
                                 'Draw the change point.
 
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1316,7 +1310,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
                             'Draw the change point.
 
                             If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1358,7 +1352,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1383,7 +1377,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1410,7 +1404,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1434,7 +1428,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1459,7 +1453,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1479,7 +1473,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1530,7 +1524,6 @@ Public Class CNVViewerWindow
         Dim Interval_Number As Integer
         Dim PanelOffset As Integer
         Dim PreviousPixel As Point
-        Dim StartAddPixel As Integer
         Dim StartPlace As Integer
         Dim ArraySmoothStart() As Integer
         Dim StartPointPlace As Integer
@@ -1539,7 +1532,6 @@ Public Class CNVViewerWindow
 
         If StartMbp = Integer.MinValue Then
             StartPointPlace = 0
-            StartAddPixel = 0
             StartMbp = 0
         Else
             StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
@@ -1548,7 +1540,6 @@ Public Class CNVViewerWindow
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
-            StartAddPixel = StartMbp
         End If
         If EndMbp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
@@ -1615,7 +1606,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1651,7 +1642,7 @@ Public Class CNVViewerWindow
                         Try
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1684,7 +1675,7 @@ Public Class CNVViewerWindow
                     For i = StartPointPlace To Endplace
                         Try
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                             'Draw the change point.
                             If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1724,7 +1715,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1749,7 +1740,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1776,7 +1767,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1800,7 +1791,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1825,7 +1816,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1846,7 +1837,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1897,7 +1888,6 @@ Public Class CNVViewerWindow
         Dim Interval_Number As Integer
         Dim UpLine, MiddlePixel, DownLine As Point
         Dim PanelOffset As Integer
-        Dim StartAddPixel As Integer
         Dim StartPlace As Integer
         Dim StartPointPlace As Integer
         Dim SearchCNV As New BinarySearchByPlace
@@ -1905,7 +1895,6 @@ Public Class CNVViewerWindow
 
         If StartMbp = Integer.MinValue Then
             StartPointPlace = 0
-            StartAddPixel = 0
             StartMbp = 0
         Else
             StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
@@ -1914,8 +1903,6 @@ Public Class CNVViewerWindow
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
-
-            StartAddPixel = StartMbp
         End If
         If EndMbp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
@@ -1983,7 +1970,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
 
                             'Draw the change point.
                             If MiddlePixel.Y = UpLine.Y Then
@@ -2037,7 +2024,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
 
                                 'Draw the change point.
                                 If MiddlePixel.Y = UpLine.Y Then
@@ -2079,7 +2066,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
 
                                 'Draw the change point.
                                 If MiddlePixel.Y = UpLine.Y Then
@@ -2124,7 +2111,7 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
                         If MiddlePixel.Y = UpLine.Y Then
@@ -2173,7 +2160,7 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
                         If MiddlePixel.Y = UpLine.Y Then
@@ -2246,7 +2233,6 @@ Public Class CNVViewerWindow
         Dim PreviousPixel As Point
         Dim HalfHeightIndividual As Integer
         Dim StartPlace As Integer
-        Dim StartAddPixel As Integer
         Dim ArrayOfPixels() As Integer
         Dim PlaceOnImage As Point
         Dim StartPlace2 As Integer
@@ -2256,7 +2242,6 @@ Public Class CNVViewerWindow
 
         If StartMbp = Integer.MinValue Then
             StartPointPlace = 0
-            StartAddPixel = 0
             StartMbp = 0
         Else
             StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
@@ -2265,7 +2250,6 @@ Public Class CNVViewerWindow
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
-            StartAddPixel = StartMbp
         End If
         If EndMbp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
@@ -2331,7 +2315,7 @@ Public Class CNVViewerWindow
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
                         Try
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
 
                             'Draw the change point.
                             If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2369,7 +2353,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2390,7 +2374,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartAddPixel)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
