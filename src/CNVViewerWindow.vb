@@ -262,7 +262,7 @@ Public Class CNVViewerWindow
                               ByVal HeightIndividual As Integer, _
                               ByVal ThreePanels As Boolean, _
                               ByVal interval As Integer, _
-                              ByVal StartMbp As Integer)
+                              ByVal StartBp As Integer)
 
         Dim i As Integer
         Dim ImageSections As Integer
@@ -337,10 +337,10 @@ Public Class CNVViewerWindow
 
         'Calculate the X-scale.
         StepsHorizontal = WidthIndividual / interval
-        ' leftpadding is the view start in pixels. Subtracting it shifts the axis so that StartMbp
+        ' leftpadding is the view start in pixels. Subtracting it shifts the axis so that StartBp
         ' sits at x 20. Example: a width of 584 over 250,000,000 bp is about 2.34e-6 px per bp, so
         ' ticks fall every 23.4 px.
-        leftpadding = StepsHorizontal * StartMbp
+        leftpadding = StepsHorizontal * StartBp
         'Draw the dividing scale.
         CurrentPanel = CurrentPanel + 7
         NumberFont = New Font(FontFamily.GenericSansSerif, 9)
@@ -348,7 +348,7 @@ Public Class CNVViewerWindow
         ' reads "50", in Mb to match the "Mb" caption. Labels sit 5 px left of their tick and are
         ' drawn only when they fall inside the plot width. Interval_Number here counts the labels
         ' drawn.
-        For OffsetPlace = StartMbp \ 10000000 To (StartMbp + interval) \ 10000000
+        For OffsetPlace = StartBp \ 10000000 To (StartBp + interval) \ 10000000
             ' Place the distance markers and label them.
             g.DrawLine(Pens.Black, _
                 CSng(StepsHorizontal * OffsetPlace * 10000000 - leftpadding + 20), CurrentPanel, _
@@ -373,7 +373,7 @@ Public Class CNVViewerWindow
         ' is blanked and the interval is written out in bp instead.
         If Interval_Number < 2 Then
             g.FillRectangle(Brushes.White, 1, CurrentPanel, WidthIndividual + 48, 14)
-            g.DrawString("Interval starts at " & ToNumberString(StartMbp) & " bp and ends at " & ToNumberString(StartMbp + interval) & " bp", _
+            g.DrawString("Interval starts at " & ToNumberString(StartBp) & " bp and ends at " & ToNumberString(StartBp + interval) & " bp", _
                 NumberFont, Brushes.Black, 15, CurrentPanel)
         Else
             g.DrawString("Mb", NumberFont, Brushes.Black, 15 + WidthIndividual + 10, CurrentPanel)
@@ -538,7 +538,7 @@ Public Class CNVViewerWindow
     ''' chromosome when given Integer.MinValue and Integer.MaxValue. A new Databtm is built on every
     ''' call. The three data options differ only in which markers pass the IsASNP test.
     ''' </summary>
-    Private Sub CNState(ByVal StartMbp As Integer, ByVal EndMbp As Integer)
+    Private Sub CNState(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "CN State"
         Dim MidPoint As Integer
@@ -563,18 +563,18 @@ Public Class CNVViewerWindow
         Dim SearchCNV As New BinarySearchByPlace
 
         ' Integer.MinValue is the unzoomed marker from ReDraw: draw from the first marker and
-        ' measure X from position 0. StartMbp is reset to 0 because it is also the axis origin
+        ' measure X from position 0. StartBp is reset to 0 because it is also the axis origin
         ' passed to SetImageBoxes and the region label.
-        If StartMbp = Integer.MinValue Then
+        If StartBp = Integer.MinValue Then
             StartPointPlace = 0
-            StartMbp = 0
+            StartBp = 0
         Else
             ' BinarySearch returns the index on an exact hit and the bitwise complement of the
             ' next larger index on a miss. Abs(result) - 1 turns a miss into that next index and
             ' an exact hit into the marker just before it. Example: a miss with insertion point 5
             ' returns -6, giving 5; a hit at index 5 gives 4. The result is then clamped into the
             ' array.
-            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
+            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartBp, SearchCNV)) - 1
             If StartPointPlace < 0 Then
                 StartPointPlace = 0
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
@@ -583,16 +583,16 @@ Public Class CNVViewerWindow
         End If
 
 
-        ' Integer.MaxValue is the matching unzoomed end. EndMbp is replaced by the last marker's
+        ' Integer.MaxValue is the matching unzoomed end. EndBp is replaced by the last marker's
         ' position, though only the zoomed branch below reads it.
-        If EndMbp = Integer.MaxValue Then
+        If EndBp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
-            EndMbp = CNVs(CurrentChromosome)(Endplace).ChromosomePosition
+            EndBp = CNVs(CurrentChromosome)(Endplace).ChromosomePosition
         Else
-            ' On a miss, Abs(result) - 2 is the last marker before EndMbp. Example: insertion
-            ' point 5 returns -6, giving 4. If EndMbp lies before every marker the result is -1
+            ' On a miss, Abs(result) - 2 is the last marker before EndBp. Example: insertion
+            ' point 5 returns -6, giving 4. If EndBp lies before every marker the result is -1
             ' and the drawing loops run zero times; only the upper end is clamped.
-            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndMbp, SearchCNV)
+            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndBp, SearchCNV)
             If Endplace < 0 Then
                 Endplace = Math.Abs(Endplace) - 2
             End If
@@ -606,7 +606,7 @@ Public Class CNVViewerWindow
         ' that every chromosome shares one scale. Using the last element as the span assumes
         ' markers in ascending position order, which the binary searches also need.
         If IsZoomed Then
-            Interval_Number = EndMbp - StartMbp
+            Interval_Number = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
@@ -616,7 +616,7 @@ Public Class CNVViewerWindow
             End If
 
         End If
-        SetRegionLabel(StartMbp, Interval_Number)
+        SetRegionLabel(StartBp, Interval_Number)
         SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.CNState, Interval_Number)
         Dim PlaceYCenter As Integer
         Dim PlaceYStart As Integer
@@ -637,7 +637,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartMbp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
@@ -668,7 +668,7 @@ Public Class CNVViewerWindow
                             ' 0".
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -710,7 +710,7 @@ Public Class CNVViewerWindow
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -747,7 +747,7 @@ Public Class CNVViewerWindow
                         ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
 
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
 
                         'Draw the change point.
                         If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -797,7 +797,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -824,7 +824,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -850,7 +850,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -875,7 +875,7 @@ Public Class CNVViewerWindow
 
                                 ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -898,7 +898,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -921,7 +921,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -965,7 +965,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -994,7 +994,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1023,7 +1023,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1051,7 +1051,7 @@ Public Class CNVViewerWindow
 
                             ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
 
                             If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1081,7 +1081,7 @@ Public Class CNVViewerWindow
                         ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
 
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                         'Draw the change point.
 
                         If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1105,7 +1105,7 @@ Public Class CNVViewerWindow
 
                         ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                         'Draw the change point.
 
                         If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
@@ -1142,7 +1142,7 @@ Public Class CNVViewerWindow
     ''' Same layout, range handling and overlay rules as CNState; each marker is a single pixel
     ''' placed by its log ratio.
     ''' </summary>
-    Private Sub Log2Ratio(ByVal StartMbp As Integer, ByVal EndMbp As Integer)
+    Private Sub Log2Ratio(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "Log(2) ratio"
         Dim MidPoint As Integer
@@ -1162,23 +1162,23 @@ Public Class CNVViewerWindow
         Dim StartPointPlace As Integer
         Dim SearchCNV As New BinarySearchByPlace
 
-        If StartMbp = Integer.MinValue Then
+        If StartBp = Integer.MinValue Then
             StartPointPlace = 0
-            StartMbp = 0
+            StartBp = 0
         Else
-            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
+            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartBp, SearchCNV)) - 1
             If StartPointPlace < 0 Then
                 StartPointPlace = 0
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
         End If
-        ' EndMbp is left as it is here; with the unzoomed value it is never read, because the
+        ' EndBp is left as it is here; with the unzoomed value it is never read, because the
         ' unzoomed branch below ignores it.
-        If EndMbp = Integer.MaxValue Then
+        If EndBp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
         Else
-            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndMbp, SearchCNV)
+            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndBp, SearchCNV)
             If Endplace < 0 Then
                 Endplace = Math.Abs(Endplace) - 2
             End If
@@ -1188,7 +1188,7 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndMbp - StartMbp
+            Interval_Number = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
@@ -1198,7 +1198,7 @@ Public Class CNVViewerWindow
             End If
 
         End If
-        SetRegionLabel(StartMbp, Interval_Number)
+        SetRegionLabel(StartBp, Interval_Number)
         SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.Log2Ratio, Interval_Number)
         Dim PlaceYCenter As Integer
         Dim PlaceYStart As Integer
@@ -1217,7 +1217,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartMbp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
@@ -1240,7 +1240,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1276,7 +1276,7 @@ Public Class CNVViewerWindow
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
                                 'Draw the change point.
 
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1310,7 +1310,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
                             'Draw the change point.
 
                             If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1352,7 +1352,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1377,7 +1377,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1404,7 +1404,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1428,7 +1428,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1453,7 +1453,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1473,7 +1473,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1509,7 +1509,7 @@ Public Class CNVViewerWindow
     ''' Same layout and overlay rules as Log2Ratio; the smooth signal is offset by 2 like the CN
     ''' state.
     ''' </summary>
-    Private Sub SmoothSignal(ByVal StartMbp As Integer, ByVal EndMbp As Integer)
+    Private Sub SmoothSignal(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "Smooth signal"
         Dim MidPoint As Integer
@@ -1530,21 +1530,21 @@ Public Class CNVViewerWindow
         Dim SearchCNV As New BinarySearchByPlace
 
 
-        If StartMbp = Integer.MinValue Then
+        If StartBp = Integer.MinValue Then
             StartPointPlace = 0
-            StartMbp = 0
+            StartBp = 0
         Else
-            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
+            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartBp, SearchCNV)) - 1
             If StartPointPlace < 0 Then
                 StartPointPlace = 0
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
         End If
-        If EndMbp = Integer.MaxValue Then
+        If EndBp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
         Else
-            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndMbp, SearchCNV)
+            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndBp, SearchCNV)
             If Endplace < 0 Then
                 Endplace = Math.Abs(Endplace) - 2
             End If
@@ -1554,7 +1554,7 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndMbp - StartMbp
+            Interval_Number = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
@@ -1564,7 +1564,7 @@ Public Class CNVViewerWindow
             End If
 
         End If
-        SetRegionLabel(StartMbp, Interval_Number)
+        SetRegionLabel(StartBp, Interval_Number)
         SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.SmoothSignal, Interval_Number)
         Dim PlaceYCenter As Integer
         Dim PlaceYStart As Integer
@@ -1582,7 +1582,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartMbp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
@@ -1606,7 +1606,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1642,7 +1642,7 @@ Public Class CNVViewerWindow
                         Try
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1675,7 +1675,7 @@ Public Class CNVViewerWindow
                     For i = StartPointPlace To Endplace
                         Try
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                             'Draw the change point.
                             If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1715,7 +1715,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1740,7 +1740,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1767,7 +1767,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1791,7 +1791,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1816,7 +1816,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1837,7 +1837,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1873,7 +1873,7 @@ Public Class CNVViewerWindow
     ''' Draws loss of heterozygosity as ticks on two fixed rows per panel; only SNP markers are
     ''' plotted, whichever data option is checked.
     ''' </summary>
-    Private Sub LOH(ByVal StartMbp As Integer, ByVal EndMbp As Integer)
+    Private Sub LOH(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "LOH"
         Dim MidPoint As Integer
@@ -1893,21 +1893,21 @@ Public Class CNVViewerWindow
         Dim SearchCNV As New BinarySearchByPlace
 
 
-        If StartMbp = Integer.MinValue Then
+        If StartBp = Integer.MinValue Then
             StartPointPlace = 0
-            StartMbp = 0
+            StartBp = 0
         Else
-            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
+            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartBp, SearchCNV)) - 1
             If StartPointPlace < 0 Then
                 StartPointPlace = 0
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
         End If
-        If EndMbp = Integer.MaxValue Then
+        If EndBp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
         Else
-            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndMbp, SearchCNV)
+            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndBp, SearchCNV)
             If Endplace < 0 Then
                 Endplace = Math.Abs(Endplace) - 2
             End If
@@ -1917,7 +1917,7 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndMbp - StartMbp
+            Interval_Number = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
@@ -1927,7 +1927,7 @@ Public Class CNVViewerWindow
             End If
 
         End If
-        SetRegionLabel(StartMbp, Interval_Number)
+        SetRegionLabel(StartBp, Interval_Number)
         SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.LOH, Interval_Number)
         Dim PlaceYCenter As Integer
         Dim PlaceYStart As Integer
@@ -1948,7 +1948,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartMbp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
@@ -1970,7 +1970,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
 
                             'Draw the change point.
                             If MiddlePixel.Y = UpLine.Y Then
@@ -2024,7 +2024,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
 
                                 'Draw the change point.
                                 If MiddlePixel.Y = UpLine.Y Then
@@ -2066,7 +2066,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
 
                                 'Draw the change point.
                                 If MiddlePixel.Y = UpLine.Y Then
@@ -2111,7 +2111,7 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
                         If MiddlePixel.Y = UpLine.Y Then
@@ -2160,7 +2160,7 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
                         If MiddlePixel.Y = UpLine.Y Then
@@ -2217,7 +2217,7 @@ Public Class CNVViewerWindow
     ''' Draws allele difference as single pixels for SNP markers only, whichever data option is
     ''' checked.
     ''' </summary>
-    Private Sub AlleleDifference(ByVal StartMbp As Integer, ByVal EndMbp As Integer)
+    Private Sub AlleleDifference(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "Allele difference"
         Dim MidPoint As Integer
@@ -2240,21 +2240,21 @@ Public Class CNVViewerWindow
         Dim SearchCNV As New BinarySearchByPlace
 
 
-        If StartMbp = Integer.MinValue Then
+        If StartBp = Integer.MinValue Then
             StartPointPlace = 0
-            StartMbp = 0
+            StartBp = 0
         Else
-            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartMbp, SearchCNV)) - 1
+            StartPointPlace = Math.Abs(Array.BinarySearch(CNVs(CurrentChromosome), StartBp, SearchCNV)) - 1
             If StartPointPlace < 0 Then
                 StartPointPlace = 0
             ElseIf StartPointPlace > CNVs(CurrentChromosome).GetUpperBound(0) Then
                 StartPointPlace = CNVs(CurrentChromosome).GetUpperBound(0)
             End If
         End If
-        If EndMbp = Integer.MaxValue Then
+        If EndBp = Integer.MaxValue Then
             Endplace = CNVs(CurrentChromosome).GetUpperBound(0)
         Else
-            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndMbp, SearchCNV)
+            Endplace = Array.BinarySearch(CNVs(CurrentChromosome), EndBp, SearchCNV)
             If Endplace < 0 Then
                 Endplace = Math.Abs(Endplace) - 2
             End If
@@ -2264,7 +2264,7 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndMbp - StartMbp
+            Interval_Number = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
@@ -2274,7 +2274,7 @@ Public Class CNVViewerWindow
             End If
 
         End If
-        SetRegionLabel(StartMbp, Interval_Number)
+        SetRegionLabel(StartBp, Interval_Number)
         SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.AlleleDifference, Interval_Number)
         HalfHeightIndividual = HeightIndividual \ 2
 
@@ -2294,7 +2294,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartMbp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
 
 
         ' Deduplicated by pixel row, as in Log2Ratio.
@@ -2315,7 +2315,7 @@ Public Class CNVViewerWindow
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
                         Try
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
 
                             'Draw the change point.
                             If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2353,7 +2353,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2374,7 +2374,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartMbp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -3334,9 +3334,9 @@ Public Class CNVViewerWindow
     ''' Shows the start and the start plus the interval; for the unzoomed view that is 0 to the full
     ''' span.
     ''' </summary>
-    Private Sub SetRegionLabel(ByVal StartMbp As Integer, ByVal Interval As Integer)
+    Private Sub SetRegionLabel(ByVal StartBp As Integer, ByVal Interval As Integer)
         ' Sets the data in the 'Data selection options' panel
-        lblRegion.Text = "Interval starts at " & ToNumberString(StartMbp) & " bp and ends at " & ToNumberString(StartMbp + Interval) & " bp"
+        lblRegion.Text = "Interval starts at " & ToNumberString(StartBp) & " bp and ends at " & ToNumberString(StartBp + Interval) & " bp"
     End Sub
 
     ''' <summary>
