@@ -541,11 +541,11 @@ Public Class CNVViewerWindow
     Private Sub CNState(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "CN State"
-        Dim MidPoint As Integer
+        Dim Individual As Integer
         Dim i As Integer
         ' Combo index 0 is chromosome 1, so one is added to reach the chromosome-numbered arrays.
         Dim CurrentChromosome As Integer = cboChromosome.SelectedIndex + 1
-        ' MidPoint runs over this count and indexes both Status and each marker's per-individual
+        ' Individual runs over this count and indexes both Status and each marker's per-individual
         ' values.
         Dim NumberOfFiles As Integer = Status.Length
         Dim Endplace As Integer
@@ -648,10 +648,10 @@ Public Class CNVViewerWindow
 
         If rdoCNVOnly.Checked Then
             'draw the CNVs.
-            For MidPoint = 0 To NumberOfFiles - 1
+            For Individual = 0 To NumberOfFiles - 1
                 ' Individuals chosen as overlay are skipped here and drawn last.
-                If OverLay(MidPoint) = False Then
-                    If Status(MidPoint) Then
+                If OverLay(Individual) = False Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -666,7 +666,7 @@ Public Class CNVViewerWindow
                             ' with HeightIndividual 115 (VerticalScale about 19.17): state 4 lands
                             ' at 67 - 38 = 29 and state 0 at 105, the lines labelled " 4" and "
                             ' 0".
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
                             PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
@@ -691,13 +691,13 @@ Public Class CNVViewerWindow
 
                 End If
 
-            Next MidPoint
+            Next Individual
 
         ElseIf rdoSNPsOnly.Checked Then
             'draw the SNPs.
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
-                    If Status(MidPoint) Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -707,7 +707,7 @@ Public Class CNVViewerWindow
 
                         If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
 
                             'get the location of the point on the image.
                             PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
@@ -730,13 +730,13 @@ Public Class CNVViewerWindow
 
                 End If
 
-            Next MidPoint
+            Next Individual
         Else
             ' Data option "SNPs and CNVs": every marker in range is plotted, with SNPs read
             ' through the CNV type as well.
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
-                    If Status(MidPoint) Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -744,7 +744,7 @@ Public Class CNVViewerWindow
                     CleanArray(ArrayCNState)
                     For i = StartPointPlace To Endplace
 
-                        ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                        ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
 
                         'get the location of the point on the image.
                         PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
@@ -766,19 +766,19 @@ Public Class CNVViewerWindow
 
                 End If
 
-            Next MidPoint
+            Next Individual
 
         End If
 
 
         'Overlay one prheral for comparison.
-        For MidPoint = 0 To NumberOfFiles - 1
+        For Individual = 0 To NumberOfFiles - 1
             ' Overlay pass, run after the black pass so the colour stays on top. The chosen
             ' individual is redrawn in OverLayColour on its own panel. With the separate panel on,
             ' a black copy also goes one panel down for an affected individual and one panel up
             ' for an unaffected one, so the copy always lands in the middle "Selected" panel.
-            If OverLay(MidPoint) Then
-                If Status(MidPoint) Then
+            If OverLay(Individual) Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
                     PanelOffset = HeightIndividual
                 Else
@@ -795,7 +795,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
                                 PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
@@ -822,7 +822,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
                                 PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
@@ -848,7 +848,7 @@ Public Class CNVViewerWindow
                         For i = StartPointPlace To Endplace
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
                                 PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
@@ -873,7 +873,7 @@ Public Class CNVViewerWindow
                         For i = StartPointPlace To Endplace
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
                                 PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                                 'Draw the change point.
@@ -896,7 +896,7 @@ Public Class CNVViewerWindow
                     If chkSeparatePanel.Checked Then
                         For i = StartPointPlace To Endplace
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
                             PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
@@ -919,7 +919,7 @@ Public Class CNVViewerWindow
                     Else
                         For i = StartPointPlace To Endplace
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(MidPoint)
+                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
                             PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
                             'Draw the change point.
@@ -942,7 +942,7 @@ Public Class CNVViewerWindow
                 End If
             End If
 
-        Next MidPoint
+        Next Individual
 
 
         'Overlay one prheral for comparison.
@@ -1145,7 +1145,7 @@ Public Class CNVViewerWindow
     Private Sub Log2Ratio(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "Log(2) ratio"
-        Dim MidPoint As Integer
+        Dim Individual As Integer
         Dim i As Integer
         Dim CurrentChromosome As Integer = cboChromosome.SelectedIndex + 1
         Dim NumberOfFiles As Integer = Status.Length
@@ -1227,10 +1227,10 @@ Public Class CNVViewerWindow
         ReDim ArrayLog2Ratio(HeigthImage)
         If rdoCNVOnly.Checked Then
             'draw the CNVs.
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
                     CleanArray(ArrayLog2Ratio)
-                    If Status(MidPoint) Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -1240,7 +1240,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1258,14 +1258,14 @@ Public Class CNVViewerWindow
 
                 End If
 
-            Next MidPoint
+            Next Individual
 
         ElseIf rdoSNPsOnly.Checked Then
             'draw the SNPs.
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
                     CleanArray(ArrayLog2Ratio)
-                    If Status(MidPoint) Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -1276,7 +1276,7 @@ Public Class CNVViewerWindow
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
                                 'Draw the change point.
 
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1295,12 +1295,12 @@ Public Class CNVViewerWindow
 
                 End If
 
-            Next MidPoint
+            Next Individual
         Else
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
                     CleanArray(ArrayLog2Ratio)
-                    If Status(MidPoint) Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -1310,7 +1310,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
                             'Draw the change point.
 
                             If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1327,17 +1327,17 @@ Public Class CNVViewerWindow
 
                 End If
 
-            Next MidPoint
+            Next Individual
 
         End If
 
         'Overlay one prheral for comparison.
-        For MidPoint = 0 To NumberOfFiles - 1
+        For Individual = 0 To NumberOfFiles - 1
             ' Same overlay rules as CNState, one pixel per marker; the black copy goes to Y +
             ' PanelOffset in the "Selected" panel.
-            If OverLay(MidPoint) Then
+            If OverLay(Individual) Then
                 CleanArray(ArrayLog2Ratio)
-                If Status(MidPoint) Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
                     PanelOffset = HeightIndividual
                 Else
@@ -1352,7 +1352,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1377,7 +1377,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1404,7 +1404,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1428,7 +1428,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1453,7 +1453,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1473,7 +1473,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(MidPoint)))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1492,7 +1492,7 @@ Public Class CNVViewerWindow
                 End If
             End If
 
-        Next MidPoint
+        Next Individual
         'remove left over padding.
         g.FillRectangle(Brushes.White, WidthIndividual + 22, 10, 6, HeigthImage - 40)
 
@@ -1512,7 +1512,7 @@ Public Class CNVViewerWindow
     Private Sub SmoothSignal(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "Smooth signal"
-        Dim MidPoint As Integer
+        Dim Individual As Integer
         Dim i As Integer
         Dim CurrentChromosome As Integer = cboChromosome.SelectedIndex + 1
         Dim NumberOfFiles As Integer = Status.Length
@@ -1590,10 +1590,10 @@ Public Class CNVViewerWindow
         ReDim ArraySmoothStart(HeigthImage)
         If rdoCNVOnly.Checked Then
             'draw the CNVs.
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
                     CleanArray(ArraySmoothStart)
-                    If Status(MidPoint) Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -1606,7 +1606,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1625,14 +1625,14 @@ Public Class CNVViewerWindow
                     Next i
                 End If
 
-            Next MidPoint
+            Next Individual
 
         ElseIf rdoSNPsOnly.Checked Then
             'draw the SNPs.
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
                     CleanArray(ArraySmoothStart)
-                    If Status(MidPoint) Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -1642,7 +1642,7 @@ Public Class CNVViewerWindow
                         Try
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1661,13 +1661,13 @@ Public Class CNVViewerWindow
                     Next i
                 End If
 
-            Next MidPoint
+            Next Individual
 
         Else
-            For MidPoint = 0 To NumberOfFiles - 1
-                If OverLay(MidPoint) = False Then
+            For Individual = 0 To NumberOfFiles - 1
+                If OverLay(Individual) = False Then
                     CleanArray(ArraySmoothStart)
-                    If Status(MidPoint) Then
+                    If Status(Individual) Then
                         StartPlace = PlaceYCenter
                     Else
                         StartPlace = PlaceYStart
@@ -1675,7 +1675,7 @@ Public Class CNVViewerWindow
                     For i = StartPointPlace To Endplace
                         Try
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                             'Draw the change point.
                             If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1691,16 +1691,16 @@ Public Class CNVViewerWindow
                     Next i
                 End If
 
-            Next MidPoint
+            Next Individual
 
         End If
         'Overlay one prheral for comparison.
-        For MidPoint = 0 To NumberOfFiles - 1
+        For Individual = 0 To NumberOfFiles - 1
             ' Same overlay rules as CNState; the black copy goes PanelOffset rows away into the
             ' "Selected" panel.
-            If OverLay(MidPoint) Then
+            If OverLay(Individual) Then
                 CleanArray(ArraySmoothStart)
-                If Status(MidPoint) Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
                     PanelOffset = HeightIndividual
                 Else
@@ -1715,7 +1715,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1740,7 +1740,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1767,7 +1767,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1791,7 +1791,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
                                     If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1816,7 +1816,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1837,7 +1837,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(MidPoint) - 2))))
+                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
                                 If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
@@ -1856,7 +1856,7 @@ Public Class CNVViewerWindow
                 End If
             End If
 
-        Next MidPoint
+        Next Individual
         'remove left over padding.
         g.FillRectangle(Brushes.White, WidthIndividual + 22, 10, 6, HeigthImage - 40)
 
@@ -1876,7 +1876,7 @@ Public Class CNVViewerWindow
     Private Sub LOH(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "LOH"
-        Dim MidPoint As Integer
+        Dim Individual As Integer
         Dim i As Integer
         Dim CurrentChromosome As Integer = cboChromosome.SelectedIndex + 1
         Dim NumberOfFiles As Integer = Status.Length
@@ -1952,9 +1952,9 @@ Public Class CNVViewerWindow
 
         Dim PenChromosome As Color = Color.Black
 
-        For MidPoint = 0 To NumberOfFiles - 1
-            If OverLay(MidPoint) = False Then
-                If Status(MidPoint) Then
+        For Individual = 0 To NumberOfFiles - 1
+            If OverLay(Individual) = False Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
                 Else
                     StartPlace = PlaceYStart
@@ -1970,7 +1970,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                             'Draw the change point.
                             If MiddlePixel.Y = UpLine.Y Then
@@ -2000,13 +2000,13 @@ Public Class CNVViewerWindow
                 Next i
             End If
 
-        Next MidPoint
+        Next Individual
 
 
         'Overlay one prheral for comparison.
-        For MidPoint = 0 To NumberOfFiles - 1
-            If OverLay(MidPoint) Then
-                If Status(MidPoint) Then
+        For Individual = 0 To NumberOfFiles - 1
+            If OverLay(Individual) Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
                     PanelOffset = HeightIndividual
                 Else
@@ -2024,7 +2024,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                                 'Draw the change point.
                                 If MiddlePixel.Y = UpLine.Y Then
@@ -2066,7 +2066,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(MidPoint))))
+                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                                 'Draw the change point.
                                 If MiddlePixel.Y = UpLine.Y Then
@@ -2097,7 +2097,7 @@ Public Class CNVViewerWindow
 
             End If
 
-        Next MidPoint
+        Next Individual
         ' The "Show linked" slot: LOHMask drawn on the affected panel in the overlay colour, with
         ' a black copy one panel down when the separate panel is on.
         If OverLay(OverLay.GetUpperBound(0)) Then
@@ -2220,7 +2220,7 @@ Public Class CNVViewerWindow
     Private Sub AlleleDifference(ByVal StartBp As Integer, ByVal EndBp As Integer)
 
         GroupBox2.Text = "Allele difference"
-        Dim MidPoint As Integer
+        Dim Individual As Integer
         Dim i As Integer
         Dim CurrentChromosome As Integer = cboChromosome.SelectedIndex + 1
         Dim NumberOfFiles As Integer = Status.Length
@@ -2301,10 +2301,10 @@ Public Class CNVViewerWindow
         ReDim ArrayOfPixels(HeigthImage)
         Dim PenChromosome As Color = Color.Black
 
-        For MidPoint = 0 To NumberOfFiles - 1
-            If OverLay(MidPoint) = False Then
+        For Individual = 0 To NumberOfFiles - 1
+            If OverLay(Individual) = False Then
                 CleanArray(ArrayOfPixels)
-                If Status(MidPoint) Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
 
                 Else
@@ -2315,7 +2315,7 @@ Public Class CNVViewerWindow
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
                         Try
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
 
                             'Draw the change point.
                             If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2333,15 +2333,15 @@ Public Class CNVViewerWindow
                 Next i
             End If
 
-        Next MidPoint
+        Next Individual
 
         'Overlay one prheral for comparison.
-        For MidPoint = 0 To NumberOfFiles - 1
+        For Individual = 0 To NumberOfFiles - 1
             ' StartPlace2 plays the part of PanelOffset: the black copy goes one panel down for
             ' affected and one panel up for unaffected, into the "Selected" panel.
-            If OverLay(MidPoint) Then
+            If OverLay(Individual) Then
                 CleanArray(ArrayOfPixels)
-                If Status(MidPoint) Then
+                If Status(Individual) Then
                     StartPlace = PlaceYCenter
                     StartPlace2 = HeightIndividual
                 Else
@@ -2353,7 +2353,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2374,7 +2374,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(MidPoint))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2393,7 +2393,7 @@ Public Class CNVViewerWindow
 
             End If
 
-        Next MidPoint
+        Next Individual
         'remove left over padding.
         g.FillRectangle(Brushes.White, WidthIndividual + 22, 10, 6, HeigthImage - 40)
 
@@ -2413,11 +2413,11 @@ Public Class CNVViewerWindow
     ''' </summary>
     Private Function CleanArray(ByVal ThisArray() As Integer) As Integer()
         'Sets all elements in an array of integers to zero
-        Dim MidPoint As Integer
+        Dim index As Integer
 
-        For MidPoint = 0 To ThisArray.GetUpperBound(0)
-            ThisArray(MidPoint) = 0
-        Next MidPoint
+        For index = 0 To ThisArray.GetUpperBound(0)
+            ThisArray(index) = 0
+        Next index
 
         CleanArray = ThisArray
     End Function
@@ -2812,11 +2812,11 @@ Public Class CNVViewerWindow
     ''' Sets exactly one OverLay slot: an individual, "None" or "Show linked".
     ''' </summary>
     Private Sub cboFiles_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboFiles.SelectedIndexChanged
-        Dim MidPoint As Integer
+        Dim index As Integer
 
-        For MidPoint = 0 To OverLay.GetUpperBound(0)
-            OverLay(MidPoint) = False
-        Next MidPoint
+        For index = 0 To OverLay.GetUpperBound(0)
+            OverLay(index) = False
+        Next index
         OverLay(cboFiles.SelectedIndex) = True
         ReDraw()
 
