@@ -283,8 +283,6 @@ Public Class CNVViewerWindow
 
         SF.FormatFlags = StringFormatFlags.DirectionVertical
 
-        Dim PenCurrentPanel As Color = Color.Black
-
         '   Set the number of images displayed.
 
         If HasUnaffectes Then
@@ -2230,8 +2228,6 @@ Public Class CNVViewerWindow
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
         Dim Interval_Number As Integer
-        Dim PreviousPixel As Point
-        Dim HalfHeightIndividual As Integer
         Dim StartPlace As Integer
         Dim ArrayOfPixels() As Integer
         Dim PlaceOnImage As Point
@@ -2276,7 +2272,6 @@ Public Class CNVViewerWindow
         End If
         SetRegionLabel(StartBp, Interval_Number)
         SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.AlleleDifference, Interval_Number)
-        HalfHeightIndividual = HeightIndividual \ 2
 
         Dim PlaceYCenter As Integer
         Dim PlaceYStart As Integer
@@ -2499,8 +2494,8 @@ Public Class CNVViewerWindow
         End If
 
         Dim ScaleFrom, ScaleTo As Integer
-        Dim VerticalScale As Single, HorizontalScale As Single
-        Dim WidthIndividual, HeigthImage As Integer
+        Dim HorizontalScale As Single
+        Dim WidthIndividual As Integer
 
         Try
             Me.Text = "CNVviewer: Drawing chromosome " & cboChromosome.Text
@@ -3015,7 +3010,7 @@ Public Class CNVViewerWindow
         Dim ColumsArray() As Boolean
         Dim Allpatients As String
         Dim ChromosomeDelimitArray, MaxPosition As Integer
-        Dim IntervalLine, IntervalColum As Single
+        Dim IntervalColum As Single
         Dim StartInterval As Integer
         Dim NumberOftabs As String
         Dim Endinterval As Integer
@@ -3350,7 +3345,7 @@ Public Class CNVViewerWindow
         Dim g As Graphics = System.Drawing.Graphics.FromImage(Databtm)
         Dim i As Integer
         Dim TotalScale As Integer
-        Dim ImageHeight, WidthImage As Integer
+        Dim ImageHeight As Integer
         Dim PlaceForward As Point
         Dim PlaceReverse As Point
         Dim HorizontalScale As Single
@@ -3412,9 +3407,8 @@ Public Class CNVViewerWindow
         Dim g As Graphics = System.Drawing.Graphics.FromImage(Databtm)
         Dim i As Integer
         Dim TotalScale As Integer
-        Dim ImageHeight, WidthImage As Integer
+        Dim ImageHeight As Integer
         Dim PlaceForward As Point
-        Dim PlaceReverse As Point
         Dim HorizontalScale As Single
         Dim LabelPosition As Boolean
         'Set the end points of the image.
@@ -3436,7 +3430,6 @@ Public Class CNVViewerWindow
         SetValues(ImageHeight, HorizontalScale, TotalScale)
 
         PlaceForward.X = StartPoint
-        PlaceReverse.X = StartPoint
         If CytoBands(chromosome) IsNot Nothing Then
             PlaceForward.Y = p1.Height - 20
             'Draw each cytoband.
@@ -3462,7 +3455,6 @@ Public Class CNVViewerWindow
     ''' </summary>
     Private Sub FindCCDSTitle(ByVal SearchObject As ProjectTypes.Feature, ByVal CursorPoint As Integer)
         ' Draw the title of any clicked ccds item
-        Dim TotalPixels As Integer
         Dim PlaceInSequence As Integer, ChromosomeNumber As Integer
 
         Dim HorizontalScale As Single, DVFS As Integer
@@ -3508,7 +3500,6 @@ Public Class CNVViewerWindow
     ''' </summary>
     Private Sub FindCytobandTitle(ByVal SearchObject As ProjectTypes.Feature, ByVal CursorPoint As Integer)
         'Print the title of any clicked cytoband item
-        Dim TotalPixels As Integer
         Dim PlaceInSequence As Integer, ChromosomeNumber As Integer
 
         Dim HorizontalScale As Single, DVFS As Integer
