@@ -3009,8 +3009,8 @@ Public Class CNVViewerWindow
         Dim NumberOfPatients As Integer, i As Integer, WriteRSName As Boolean
         Dim ColumsArray() As Boolean
         Dim Allpatients As String
-        Dim ChromosomeDelimitArray, MaxPosition As Integer
-        Dim IntervalColum As Single
+        Dim CurrentChromosome, WidthIndividual As Integer
+        Dim HorizontalScale As Single
         Dim StartInterval As Integer
         Dim NumberOftabs As String
         Dim Endinterval As Integer
@@ -3020,18 +3020,18 @@ Public Class CNVViewerWindow
         ElseIf FileName = "" Then
             ' no file chosen, exit
         Else
-            ChromosomeDelimitArray = cboChromosome.SelectedIndex + 1
+            CurrentChromosome = cboChromosome.SelectedIndex + 1
             Try
                 ' The span that ReDraw drew the selection with: chromosome 1's, or the shown one's.
                 Maximum = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
-                If chkFullSpan.Checked = False Then Maximum = CNVs(ChromosomeDelimitArray)(CNVs(ChromosomeDelimitArray).GetUpperBound(0)).ChromosomePosition
-                SetValues(MaxPosition, IntervalColum, Maximum)
+                If chkFullSpan.Checked = False Then Maximum = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
+                SetValues(WidthIndividual, HorizontalScale, Maximum)
                 If MouseDownHere > MouseUpHere Then
-                    StartInterval = (MouseUpHere - 20) / IntervalColum
-                    Endinterval = (MouseDownHere - 20) / IntervalColum
+                    StartInterval = (MouseUpHere - 20) / HorizontalScale
+                    Endinterval = (MouseDownHere - 20) / HorizontalScale
                 Else
-                    StartInterval = (MouseDownHere - 20) / IntervalColum
-                    Endinterval = (MouseUpHere - 20) / IntervalColum
+                    StartInterval = (MouseDownHere - 20) / HorizontalScale
+                    Endinterval = (MouseUpHere - 20) / HorizontalScale
                 End If
 
                 ' RS names exist only for SNP markers, so the column is left out in CNV-only mode.
@@ -3098,35 +3098,35 @@ Public Class CNVViewerWindow
 
                     ' Every marker of the chromosome is scanned; rows are kept by position and
                     ' marker type.
-                    For i = 0 To CNVs(ChromosomeDelimitArray).GetUpperBound(0)
+                    For i = 0 To CNVs(CurrentChromosome).GetUpperBound(0)
 
-                        If CNVs(ChromosomeDelimitArray)(i).ChromosomePosition >= StartInterval AndAlso _
-                            CNVs(ChromosomeDelimitArray)(i).ChromosomePosition <= Endinterval AndAlso _
-                            CNVs(ChromosomeDelimitArray)(i).IsASNP = False Then
-                            SR.WriteLine(CNVs(ChromosomeDelimitArray)(i).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
+                        If CNVs(CurrentChromosome)(i).ChromosomePosition >= StartInterval AndAlso _
+                            CNVs(CurrentChromosome)(i).ChromosomePosition <= Endinterval AndAlso _
+                            CNVs(CurrentChromosome)(i).IsASNP = False Then
+                            SR.WriteLine(CNVs(CurrentChromosome)(i).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
                         End If
 
                     Next i
                 ElseIf rdoSNPsOnly.Checked Then
 
-                    For i = 0 To CNVs(ChromosomeDelimitArray).GetUpperBound(0)
+                    For i = 0 To CNVs(CurrentChromosome).GetUpperBound(0)
 
-                        If CNVs(ChromosomeDelimitArray)(i).ChromosomePosition >= StartInterval AndAlso _
-                            CNVs(ChromosomeDelimitArray)(i).ChromosomePosition <= Endinterval AndAlso _
-                            CNVs(ChromosomeDelimitArray)(i).IsASNP = True Then
-                            SR.WriteLine(CType(CNVs(ChromosomeDelimitArray)(i), SNP).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
+                        If CNVs(CurrentChromosome)(i).ChromosomePosition >= StartInterval AndAlso _
+                            CNVs(CurrentChromosome)(i).ChromosomePosition <= Endinterval AndAlso _
+                            CNVs(CurrentChromosome)(i).IsASNP = True Then
+                            SR.WriteLine(CType(CNVs(CurrentChromosome)(i), SNP).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
                         End If
 
                     Next i
                 ElseIf rdoCNVsAndSNPs.Checked Then
-                    For i = 0 To CNVs(ChromosomeDelimitArray).GetUpperBound(0)
+                    For i = 0 To CNVs(CurrentChromosome).GetUpperBound(0)
 
-                        If CNVs(ChromosomeDelimitArray)(i).ChromosomePosition >= StartInterval AndAlso _
-                            CNVs(ChromosomeDelimitArray)(i).ChromosomePosition <= Endinterval Then
-                            If CNVs(ChromosomeDelimitArray)(i).IsASNP = False Then
-                                SR.WriteLine(CNVs(ChromosomeDelimitArray)(i).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
+                        If CNVs(CurrentChromosome)(i).ChromosomePosition >= StartInterval AndAlso _
+                            CNVs(CurrentChromosome)(i).ChromosomePosition <= Endinterval Then
+                            If CNVs(CurrentChromosome)(i).IsASNP = False Then
+                                SR.WriteLine(CNVs(CurrentChromosome)(i).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
                             Else
-                                SR.WriteLine(CType(CNVs(ChromosomeDelimitArray)(i), SNP).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
+                                SR.WriteLine(CType(CNVs(CurrentChromosome)(i), SNP).WriteLine(ColumsArray, NumberOfPatients, WriteRSName))
                             End If
                         End If
 
@@ -3345,7 +3345,7 @@ Public Class CNVViewerWindow
         Dim g As Graphics = System.Drawing.Graphics.FromImage(Databtm)
         Dim i As Integer
         Dim TotalScale As Integer
-        Dim ImageHeight As Integer
+        Dim WidthIndividual As Integer
         Dim PlaceForward As Point
         Dim PlaceReverse As Point
         Dim HorizontalScale As Single
@@ -3369,7 +3369,7 @@ Public Class CNVViewerWindow
             TotalScale = Math.Abs(Endpoint - StartPoint)
         End If
 
-        SetValues(ImageHeight, HorizontalScale, TotalScale)
+        SetValues(WidthIndividual, HorizontalScale, TotalScale)
 
         ' X holds the view start in bp, not a pixel.
         PlaceForward.X = StartPoint
@@ -3407,7 +3407,7 @@ Public Class CNVViewerWindow
         Dim g As Graphics = System.Drawing.Graphics.FromImage(Databtm)
         Dim i As Integer
         Dim TotalScale As Integer
-        Dim ImageHeight As Integer
+        Dim WidthIndividual As Integer
         Dim PlaceForward As Point
         Dim HorizontalScale As Single
         Dim LabelPosition As Boolean
@@ -3427,7 +3427,7 @@ Public Class CNVViewerWindow
             TotalScale = Math.Abs(Endpoint - StartPoint)
         End If
 
-        SetValues(ImageHeight, HorizontalScale, TotalScale)
+        SetValues(WidthIndividual, HorizontalScale, TotalScale)
 
         PlaceForward.X = StartPoint
         If CytoBands(chromosome) IsNot Nothing Then
@@ -3457,7 +3457,7 @@ Public Class CNVViewerWindow
         ' Draw the title of any clicked ccds item
         Dim PlaceInSequence As Integer, ChromosomeNumber As Integer
 
-        Dim HorizontalScale As Single, DVFS As Integer
+        Dim HorizontalScale As Single, WidthIndividual As Integer
         Try
             ChromosomeNumber = cboChromosome.SelectedIndex + 1
 
@@ -3465,12 +3465,12 @@ Public Class CNVViewerWindow
             ' spans CurrentFragmentLengthBP. Example: unzoomed, a width of 584 and a span of
             ' 249,000,000 bp put x 312 at (312 - 20) / scale = 124,500,000 bp.
             If IsZoomed Then
-                SetValues(DVFS, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
+                SetValues(WidthIndividual, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
                 PlaceInSequence = CInt((CursorPoint - 20) / HorizontalScale) + CurentStartPointBPs
 
 
             Else
-                SetValues(DVFS, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
+                SetValues(WidthIndividual, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
                 PlaceInSequence = ((CursorPoint - 20) / HorizontalScale)
 
             End If
@@ -3502,17 +3502,17 @@ Public Class CNVViewerWindow
         'Print the title of any clicked cytoband item
         Dim PlaceInSequence As Integer, ChromosomeNumber As Integer
 
-        Dim HorizontalScale As Single, DVFS As Integer
+        Dim HorizontalScale As Single, WidthIndividual As Integer
         Try
             ChromosomeNumber = cboChromosome.SelectedIndex + 1
 
             If IsZoomed Then
-                SetValues(DVFS, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
+                SetValues(WidthIndividual, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
                 PlaceInSequence = CInt((CursorPoint - 20) / HorizontalScale) + CurentStartPointBPs
 
 
             Else
-                SetValues(DVFS, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
+                SetValues(WidthIndividual, HorizontalScale, Math.Abs(CurrentFragmentLengthBP))
                 PlaceInSequence = ((CursorPoint - 20) / HorizontalScale)
 
             End If
