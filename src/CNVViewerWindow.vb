@@ -553,11 +553,11 @@ Public Class CNVViewerWindow
         Dim VerticalScale As Single, HorizontalScale As Single
         Dim Interval_Number As Integer
         Dim PanelOffset As Integer
-        Dim PreviousPixel As Point
+        Dim PlaceOnImage As Point
         Dim StartPlace As Integer
         Dim ArrayCNState() As Integer
         Dim StartPointPlace As Integer
-        Dim ReadStartPoint As Integer
+        Dim State As Integer
         Dim SearchCNV As New BinarySearchByPlace
 
         ' Integer.MinValue is the unzoomed marker from ReDraw: draw from the first marker and
@@ -664,21 +664,21 @@ Public Class CNVViewerWindow
                             ' with HeightIndividual 115 (VerticalScale about 19.17): state 4 lands
                             ' at 67 - 38 = 29 and state 0 at 105, the lines labelled " 4" and "
                             ' 0".
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
 
                                 ' Points outside the bitmap make SetPixel throw, and the Catch
                                 ' drops only that marker. The three calls draw a 3-pixel vertical
                                 ' tick.
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, PenChromosome)
                                 Catch ex As Exception
 
                                 End Try
@@ -705,19 +705,19 @@ Public Class CNVViewerWindow
 
                         If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, PenChromosome)
                                 Catch ex As Exception
 
                                 End Try
@@ -742,19 +742,19 @@ Public Class CNVViewerWindow
                     CleanArray(ArrayCNState)
                     For i = StartPointPlace To Endplace
 
-                        ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                        State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
 
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
 
                         'Draw the change point.
-                        If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                            ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                        If ArrayCNState(State) <> PlaceOnImage.X Then
+                            ArrayCNState(State) = PlaceOnImage.X
 
                             Try
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, PenChromosome)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, PenChromosome)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, PenChromosome)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, PenChromosome)
                             Catch ex As Exception
 
                             End Try
@@ -793,20 +793,20 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                                State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                                 'Draw the change point.
 
-                                If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                    ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                                If ArrayCNState(State) <> PlaceOnImage.X Then
+                                    ArrayCNState(State) = PlaceOnImage.X
                                     Try
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset + 1, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset - 1, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset + 1, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset - 1, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     Catch ex As Exception
 
                                     End Try
@@ -820,17 +820,17 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                                State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                                 'Draw the change point.
 
-                                If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                    ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                                If ArrayCNState(State) <> PlaceOnImage.X Then
+                                    ArrayCNState(State) = PlaceOnImage.X
                                     Try
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     Catch ex As Exception
 
                                     End Try
@@ -846,20 +846,20 @@ Public Class CNVViewerWindow
                         For i = StartPointPlace To Endplace
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                                State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                                 'Draw the change point.
 
-                                If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                    ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                                If ArrayCNState(State) <> PlaceOnImage.X Then
+                                    ArrayCNState(State) = PlaceOnImage.X
                                     Try
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset + 1, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset - 1, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset + 1, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset - 1, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     Catch ex As Exception
 
                                     End Try
@@ -871,17 +871,17 @@ Public Class CNVViewerWindow
                         For i = StartPointPlace To Endplace
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                                State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                                 'Draw the change point.
 
-                                If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                    ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                                If ArrayCNState(State) <> PlaceOnImage.X Then
+                                    ArrayCNState(State) = PlaceOnImage.X
                                     Try
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     Catch ex As Exception
 
                                     End Try
@@ -894,20 +894,20 @@ Public Class CNVViewerWindow
                     If chkSeparatePanel.Checked Then
                         For i = StartPointPlace To Endplace
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset + 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset - 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset - 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                 Catch ex As Exception
 
                                 End Try
@@ -917,17 +917,17 @@ Public Class CNVViewerWindow
                     Else
                         For i = StartPointPlace To Endplace
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                 Catch ex As Exception
 
                                 End Try
@@ -961,21 +961,21 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset + 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset - 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset - 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                 Catch ex As Exception
 
                                 End Try
@@ -990,18 +990,18 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                 Catch ex As Exception
 
                                 End Try
@@ -1019,21 +1019,21 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
 
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset + 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset - 1, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset - 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                 Catch ex As Exception
 
                                 End Try
@@ -1047,18 +1047,18 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
 
 
-                            ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
+                            State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                             'Draw the change point.
 
-                            If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                                ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                            If ArrayCNState(State) <> PlaceOnImage.X Then
+                                ArrayCNState(State) = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                 Catch ex As Exception
 
                                 End Try
@@ -1076,21 +1076,21 @@ Public Class CNVViewerWindow
                     For i = StartPointPlace To Endplace
 
 
-                        ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
+                        State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
 
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                         'Draw the change point.
 
-                        If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                            ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                        If ArrayCNState(State) <> PlaceOnImage.X Then
+                            ArrayCNState(State) = PlaceOnImage.X
                             Try
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset + 1, PenChromosome)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset - 1, PenChromosome)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset + 1, PenChromosome)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset - 1, PenChromosome)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                             Catch ex As Exception
 
                             End Try
@@ -1101,17 +1101,17 @@ Public Class CNVViewerWindow
                     For i = StartPointPlace To Endplace
 
 
-                        ReadStartPoint = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
+                        State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                         'get the location of the point on the image.
-                        PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (ReadStartPoint - 2))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
                         'Draw the change point.
 
-                        If ArrayCNState(ReadStartPoint) <> PreviousPixel.X Then
-                            ArrayCNState(ReadStartPoint) = PreviousPixel.X
+                        If ArrayCNState(State) <> PlaceOnImage.X Then
+                            ArrayCNState(State) = PlaceOnImage.X
                             Try
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + 1, OverLayColour)
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y - 1, OverLayColour)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                             Catch ex As Exception
 
                             End Try
@@ -1154,7 +1154,7 @@ Public Class CNVViewerWindow
         Dim VerticalScale As Single, HorizontalScale As Single
         Dim Interval_Number As Integer
         Dim PanelOffset As Integer
-        Dim PreviousPixel As Point
+        Dim PlaceOnImage As Point
         Dim StartPlace As Integer
         Dim ArrayLog2Ratio() As Integer
         Dim StartPointPlace As Integer
@@ -1238,13 +1238,13 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
-                                If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
+                                    ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                                 End If
                             End If
@@ -1274,13 +1274,13 @@ Public Class CNVViewerWindow
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
                                 'Draw the change point.
 
-                                If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
+                                    ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                                 End If
 
@@ -1308,13 +1308,13 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
                             'Draw the change point.
 
-                            If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                            If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
+                                ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                             End If
 
@@ -1350,14 +1350,14 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
-                                    If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
+                                        ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
 
                                     End If
 
@@ -1375,13 +1375,13 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
-                                    If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                        ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
 
@@ -1402,14 +1402,14 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
-                                    If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
+                                        ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
 
                                     End If
 
@@ -1426,13 +1426,13 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
-                                    If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                        ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
 
@@ -1451,14 +1451,14 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
-                                If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
+                                    ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
 
                                 End If
                             Catch ex As Exception
@@ -1471,13 +1471,13 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
-                                If ArrayLog2Ratio(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArrayLog2Ratio(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                    ArrayLog2Ratio(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                 End If
                             Catch ex As Exception
@@ -1521,7 +1521,7 @@ Public Class CNVViewerWindow
         Dim VerticalScale As Single, HorizontalScale As Single
         Dim Interval_Number As Integer
         Dim PanelOffset As Integer
-        Dim PreviousPixel As Point
+        Dim PlaceOnImage As Point
         Dim StartPlace As Integer
         Dim ArraySmoothStart() As Integer
         Dim StartPointPlace As Integer
@@ -1604,13 +1604,13 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
+                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                                 End If
 
@@ -1640,13 +1640,13 @@ Public Class CNVViewerWindow
                         Try
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
+                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                                 End If
 
@@ -1673,13 +1673,13 @@ Public Class CNVViewerWindow
                     For i = StartPointPlace To Endplace
                         Try
                             'get the location of the point on the image.
-                            PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                             'Draw the change point.
-                            If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                            If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, PenChromosome)
+                                ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                             End If
                         Catch ex As Exception
@@ -1713,14 +1713,14 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
 
@@ -1738,13 +1738,13 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
 
@@ -1765,14 +1765,14 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
 
@@ -1789,13 +1789,13 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                        Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
 
@@ -1814,14 +1814,14 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                 End If
                             Catch ex As Exception
@@ -1835,13 +1835,13 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PreviousPixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PreviousPixel.Y) <> PreviousPixel.X Then
+                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PreviousPixel.Y) = PreviousPixel.X
-                                    Databtm.SetPixel(PreviousPixel.X, PreviousPixel.Y, OverLayColour)
+                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                 End If
                             Catch ex As Exception
@@ -1884,7 +1884,7 @@ Public Class CNVViewerWindow
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
         Dim Interval_Number As Integer
-        Dim UpLine, MiddlePixel, DownLine As Point
+        Dim UpLine, PlaceOnImage, DownLine As Point
         Dim PanelOffset As Integer
         Dim StartPlace As Integer
         Dim StartPointPlace As Integer
@@ -1968,24 +1968,24 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                             'Draw the change point.
-                            If MiddlePixel.Y = UpLine.Y Then
+                            If PlaceOnImage.Y = UpLine.Y Then
 
-                                If MiddlePixel.X <> UpLine.X Then
-                                    UpLine.X = MiddlePixel.X
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, PenChromosome)
+                                If PlaceOnImage.X <> UpLine.X Then
+                                    UpLine.X = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, PenChromosome)
                                 End If
 
-                            ElseIf MiddlePixel.Y = DownLine.Y Then
-                                If MiddlePixel.X <> DownLine.X Then
-                                    DownLine.X = MiddlePixel.X
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, PenChromosome)
+                            ElseIf PlaceOnImage.Y = DownLine.Y Then
+                                If PlaceOnImage.X <> DownLine.X Then
+                                    DownLine.X = PlaceOnImage.X
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, PenChromosome)
                                 End If
 
                             End If
@@ -2022,30 +2022,30 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                                 'Draw the change point.
-                                If MiddlePixel.Y = UpLine.Y Then
+                                If PlaceOnImage.Y = UpLine.Y Then
 
-                                    If MiddlePixel.X <> UpLine.X Then
-                                        UpLine.X = MiddlePixel.X
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1 + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1 + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                    If PlaceOnImage.X <> UpLine.X Then
+                                        UpLine.X = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1 + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1 + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     End If
 
-                                ElseIf MiddlePixel.Y = DownLine.Y Then
-                                    If MiddlePixel.X <> DownLine.X Then
-                                        DownLine.X = MiddlePixel.X
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1 + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1 + PanelOffset, PenChromosome)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                ElseIf PlaceOnImage.Y = DownLine.Y Then
+                                    If PlaceOnImage.X <> DownLine.X Then
+                                        DownLine.X = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1 + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1 + PanelOffset, PenChromosome)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     End If
 
                                 End If
@@ -2064,24 +2064,24 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                 'get the location of the point on the image.
-                                MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                                 'Draw the change point.
-                                If MiddlePixel.Y = UpLine.Y Then
+                                If PlaceOnImage.Y = UpLine.Y Then
 
-                                    If MiddlePixel.X <> UpLine.X Then
-                                        UpLine.X = MiddlePixel.X
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                    If PlaceOnImage.X <> UpLine.X Then
+                                        UpLine.X = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     End If
 
-                                ElseIf MiddlePixel.Y = DownLine.Y Then
-                                    If MiddlePixel.X <> DownLine.X Then
-                                        DownLine.X = MiddlePixel.X
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                        Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                ElseIf PlaceOnImage.Y = DownLine.Y Then
+                                    If PlaceOnImage.X <> DownLine.X Then
+                                        DownLine.X = PlaceOnImage.X
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                        Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
                                     End If
 
                                 End If
@@ -2109,21 +2109,21 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
-                        If MiddlePixel.Y = UpLine.Y Then
+                        If PlaceOnImage.Y = UpLine.Y Then
 
-                            If MiddlePixel.X <> UpLine.X Then
-                                UpLine.X = MiddlePixel.X
+                            If PlaceOnImage.X <> UpLine.X Then
+                                UpLine.X = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1 + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1 + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1 + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1 + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
 
                                 Catch ex As Exception
 
@@ -2131,17 +2131,17 @@ Public Class CNVViewerWindow
 
                             End If
 
-                        ElseIf MiddlePixel.Y = DownLine.Y Then
-                            If MiddlePixel.X <> DownLine.X Then
-                                DownLine.X = MiddlePixel.X
+                        ElseIf PlaceOnImage.Y = DownLine.Y Then
+                            If PlaceOnImage.X <> DownLine.X Then
+                                DownLine.X = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1 + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1 + PanelOffset, PenChromosome)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1 + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1 + PanelOffset, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
 
                                 Catch ex As Exception
 
@@ -2158,18 +2158,18 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        MiddlePixel = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
-                        If MiddlePixel.Y = UpLine.Y Then
+                        If PlaceOnImage.Y = UpLine.Y Then
 
-                            If MiddlePixel.X <> UpLine.X Then
-                                UpLine.X = MiddlePixel.X
+                            If PlaceOnImage.X <> UpLine.X Then
+                                UpLine.X = PlaceOnImage.X
 
                                 Try
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
 
                                 Catch ex As Exception
 
@@ -2177,13 +2177,13 @@ Public Class CNVViewerWindow
 
                             End If
 
-                        ElseIf MiddlePixel.Y = DownLine.Y Then
-                            If MiddlePixel.X <> DownLine.X Then
-                                DownLine.X = MiddlePixel.X
+                        ElseIf PlaceOnImage.Y = DownLine.Y Then
+                            If PlaceOnImage.X <> DownLine.X Then
+                                DownLine.X = PlaceOnImage.X
                                 Try
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y + 1, OverLayColour)
-                                    Databtm.SetPixel(MiddlePixel.X, MiddlePixel.Y - 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + 1, OverLayColour)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y - 1, OverLayColour)
 
                                 Catch ex As Exception
 
