@@ -279,7 +279,7 @@ Public Class CNVViewerWindow
         Dim StepsHorizontal As Double
         Dim ArrayImageStats() As String
         Dim CurrentPanel As Integer = 10
-        Dim Interval_Number As Integer
+        Dim LabelsDrawn As Integer
 
         SF.FormatFlags = StringFormatFlags.DirectionVertical
 
@@ -344,8 +344,7 @@ Public Class CNVViewerWindow
         NumberFont = New Font(FontFamily.GenericSansSerif, 9)
         ' A tick every 10,000,000 bp. The label is the tick count with "0" appended, so tick 5
         ' reads "50", in Mb to match the "Mb" caption. Labels sit 5 px left of their tick and are
-        ' drawn only when they fall inside the plot width. Interval_Number here counts the labels
-        ' drawn.
+        ' drawn only when they fall inside the plot width, and LabelsDrawn counts them.
         For OffsetPlace = StartBp \ 10000000 To (StartBp + interval) \ 10000000
             ' Place the distance markers and label them.
             g.DrawLine(Pens.Black, _
@@ -356,12 +355,12 @@ Public Class CNVViewerWindow
             If OffsetPlace = 0 Then
                 If ToPlace >= 15 And ToPlace <= WidthIndividual Then
                     g.DrawString("0", NumberFont, Brushes.Black, ToPlace, CurrentPanel)
-                    Interval_Number = Interval_Number + 1
+                    LabelsDrawn = LabelsDrawn + 1
                 End If
             Else
                 If ToPlace >= 15 And ToPlace <= WidthIndividual Then
                     g.DrawString(OffsetPlace.ToString & "0", NumberFont, Brushes.Black, ToPlace, CurrentPanel)
-                    Interval_Number = Interval_Number + 1
+                    LabelsDrawn = LabelsDrawn + 1
                 End If
             End If
         Next OffsetPlace
@@ -369,7 +368,7 @@ Public Class CNVViewerWindow
 
         ' With fewer than two labels visible, as when zoomed in below roughly 10 Mb, the axis text
         ' is blanked and the interval is written out in bp instead.
-        If Interval_Number < 2 Then
+        If LabelsDrawn < 2 Then
             g.FillRectangle(Brushes.White, 1, CurrentPanel, WidthIndividual + 48, 14)
             g.DrawString("Interval starts at " & ToNumberString(StartBp) & " bp and ends at " & ToNumberString(StartBp + interval) & " bp", _
                 NumberFont, Brushes.Black, 15, CurrentPanel)
@@ -551,10 +550,10 @@ Public Class CNVViewerWindow
         Dim HeigthImage, HeightIndividual As Integer
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
-        Dim Interval_Number As Integer
+        Dim Interval As Integer
         Dim PanelOffset As Integer
         Dim PlaceOnImage As Point
-        Dim StartPlace As Integer
+        Dim PlaceY As Integer
         Dim ArrayCNState() As Integer
         Dim StartPointPlace As Integer
         Dim State As Integer
@@ -604,30 +603,30 @@ Public Class CNVViewerWindow
         ' that every chromosome shares one scale. Using the last element as the span assumes
         ' markers in ascending position order, which the binary searches also need.
         If IsZoomed Then
-            Interval_Number = EndBp - StartBp
+            Interval = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
-                Interval_Number = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
             Else
-                Interval_Number = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
             End If
 
         End If
-        SetRegionLabel(StartBp, Interval_Number)
-        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.CNState, Interval_Number)
-        Dim PlaceYCenter As Integer
-        Dim PlaceYStart As Integer
+        SetRegionLabel(StartBp, Interval)
+        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.CNState, Interval)
+        Dim PlaceYAffected As Integer
+        Dim PlaceYUnaffected As Integer
 
         ' Y of the middle line of the first, affected panel, whose top is at 10. Example:
         ' HeightIndividual 115 gives 67, the guide line labelled " 2".
-        PlaceYCenter = 10 + HeightIndividual \ 2
+        PlaceYAffected = 10 + HeightIndividual \ 2
         ' The unaffected panel is the second one, or the third when the separate "Selected" panel
         ' takes the second slot.
         If chkSeparatePanel.Checked = False Then
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual
         Else
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
         End If
 
 
@@ -635,7 +634,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
@@ -650,23 +649,23 @@ Public Class CNVViewerWindow
                 ' Individuals chosen as overlay are skipped here and drawn last.
                 If OverLay(Individual) = False Then
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
                     CleanArray(ArrayCNState)
                     For i = StartPointPlace To Endplace
 
                         If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
-                            ' Y = StartPlace - VerticalScale * (state - 2), so state 2 sits on the
+                            ' Y = PlaceY - VerticalScale * (state - 2), so state 2 sits on the
                             ' panel's middle line and each state is one guide-line step. Example
                             ' with HeightIndividual 115 (VerticalScale about 19.17): state 4 lands
                             ' at 67 - 38 = 29 and state 0 at 105, the lines labelled " 4" and "
                             ' 0".
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -696,9 +695,9 @@ Public Class CNVViewerWindow
             For Individual = 0 To NumberOfFiles - 1
                 If OverLay(Individual) = False Then
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
                     CleanArray(ArrayCNState)
                     For i = StartPointPlace To Endplace
@@ -708,7 +707,7 @@ Public Class CNVViewerWindow
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
 
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -735,9 +734,9 @@ Public Class CNVViewerWindow
             For Individual = 0 To NumberOfFiles - 1
                 If OverLay(Individual) = False Then
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
                     CleanArray(ArrayCNState)
                     For i = StartPointPlace To Endplace
@@ -745,7 +744,7 @@ Public Class CNVViewerWindow
                         State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
 
                         'get the location of the point on the image.
-                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
 
                         'Draw the change point.
                         If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -777,10 +776,10 @@ Public Class CNVViewerWindow
             ' for an unaffected one, so the copy always lands in the middle "Selected" panel.
             If OverLay(Individual) Then
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
+                    PlaceY = PlaceYAffected
                     PanelOffset = HeightIndividual
                 Else
-                    StartPlace = PlaceYStart
+                    PlaceY = PlaceYUnaffected
                     PanelOffset = 0 - HeightIndividual
                 End If
                 ' Each individual gets its own dedup record so that its points are not hidden by
@@ -795,7 +794,7 @@ Public Class CNVViewerWindow
 
                                 State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -822,7 +821,7 @@ Public Class CNVViewerWindow
 
                                 State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -848,7 +847,7 @@ Public Class CNVViewerWindow
 
                                 State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -873,7 +872,7 @@ Public Class CNVViewerWindow
 
                                 State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                                 'Draw the change point.
 
                                 If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -896,7 +895,7 @@ Public Class CNVViewerWindow
 
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -919,7 +918,7 @@ Public Class CNVViewerWindow
 
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNState(Individual)
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -948,7 +947,7 @@ Public Class CNVViewerWindow
             ' The last slot is the "Show linked" entry. It plots CNStateMask on the affected panel
             ' in the overlay colour, with a black copy one panel down when the separate panel is
             ' on.
-            StartPlace = PlaceYCenter
+            PlaceY = PlaceYAffected
             PanelOffset = HeightIndividual
 
             CleanArray(ArrayCNState)
@@ -963,7 +962,7 @@ Public Class CNVViewerWindow
 
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -992,7 +991,7 @@ Public Class CNVViewerWindow
 
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -1021,7 +1020,7 @@ Public Class CNVViewerWindow
 
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -1049,7 +1048,7 @@ Public Class CNVViewerWindow
 
                             State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                             'Draw the change point.
 
                             If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -1079,7 +1078,7 @@ Public Class CNVViewerWindow
                         State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
 
                         'get the location of the point on the image.
-                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                         'Draw the change point.
 
                         If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -1103,7 +1102,7 @@ Public Class CNVViewerWindow
 
                         State = CType(CNVs(CurrentChromosome)(i), CNV).CNStateMask
                         'get the location of the point on the image.
-                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - VerticalScale * (State - 2))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - VerticalScale * (State - 2))
                         'Draw the change point.
 
                         If ArrayCNState(State) <> PlaceOnImage.X Then
@@ -1152,10 +1151,10 @@ Public Class CNVViewerWindow
         Dim HeigthImage, HeightIndividual As Integer
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
-        Dim Interval_Number As Integer
+        Dim Interval As Integer
         Dim PanelOffset As Integer
         Dim PlaceOnImage As Point
-        Dim StartPlace As Integer
+        Dim PlaceY As Integer
         Dim ArrayLog2Ratio() As Integer
         Dim StartPointPlace As Integer
         Dim SearchCNV As New BinarySearchByPlace
@@ -1186,28 +1185,28 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndBp - StartBp
+            Interval = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
-                Interval_Number = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
             Else
-                Interval_Number = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
             End If
 
         End If
-        SetRegionLabel(StartBp, Interval_Number)
-        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.Log2Ratio, Interval_Number)
-        Dim PlaceYCenter As Integer
-        Dim PlaceYStart As Integer
+        SetRegionLabel(StartBp, Interval)
+        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.Log2Ratio, Interval)
+        Dim PlaceYAffected As Integer
+        Dim PlaceYUnaffected As Integer
 
         ' Log ratio 0 sits on the middle line. With 8 steps, HeightIndividual 115 gives
         ' VerticalScale 14.375, so a ratio of 1 lands at 67 - 14 = 53, the line labelled " 1".
-        PlaceYCenter = 10 + HeightIndividual \ 2
+        PlaceYAffected = 10 + HeightIndividual \ 2
         If chkSeparatePanel.Checked = False Then
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual
         Else
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
         End If
 
 
@@ -1215,7 +1214,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
@@ -1229,16 +1228,16 @@ Public Class CNVViewerWindow
                 If OverLay(Individual) = False Then
                     CleanArray(ArrayLog2Ratio)
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
                     For i = StartPointPlace To Endplace
                         Try
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1264,9 +1263,9 @@ Public Class CNVViewerWindow
                 If OverLay(Individual) = False Then
                     CleanArray(ArrayLog2Ratio)
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
 
                     For i = StartPointPlace To Endplace
@@ -1274,7 +1273,7 @@ Public Class CNVViewerWindow
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
                                 'Draw the change point.
 
                                 If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1299,16 +1298,16 @@ Public Class CNVViewerWindow
                 If OverLay(Individual) = False Then
                     CleanArray(ArrayLog2Ratio)
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
 
                     For i = StartPointPlace To Endplace
                         Try
 
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
                             'Draw the change point.
 
                             If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1336,10 +1335,10 @@ Public Class CNVViewerWindow
             If OverLay(Individual) Then
                 CleanArray(ArrayLog2Ratio)
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
+                    PlaceY = PlaceYAffected
                     PanelOffset = HeightIndividual
                 Else
-                    StartPlace = PlaceYStart
+                    PlaceY = PlaceYUnaffected
                     PanelOffset = 0 - HeightIndividual
                 End If
                 If rdoCNVOnly.Checked Then
@@ -1350,7 +1349,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1375,7 +1374,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1402,7 +1401,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1426,7 +1425,7 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                     'Draw the change point.
                                     If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1451,7 +1450,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1471,7 +1470,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).Log2Ratio(Individual)))))
 
                                 'Draw the change point.
                                 If ArrayLog2Ratio(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -1519,11 +1518,11 @@ Public Class CNVViewerWindow
         Dim HeigthImage, HeightIndividual As Integer
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
-        Dim Interval_Number As Integer
+        Dim Interval As Integer
         Dim PanelOffset As Integer
         Dim PlaceOnImage As Point
-        Dim StartPlace As Integer
-        Dim ArraySmoothStart() As Integer
+        Dim PlaceY As Integer
+        Dim ArraySmoothSignal() As Integer
         Dim StartPointPlace As Integer
         Dim SearchCNV As New BinarySearchByPlace
 
@@ -1552,27 +1551,27 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndBp - StartBp
+            Interval = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
-                Interval_Number = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
             Else
-                Interval_Number = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
             End If
 
         End If
-        SetRegionLabel(StartBp, Interval_Number)
-        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.SmoothSignal, Interval_Number)
-        Dim PlaceYCenter As Integer
-        Dim PlaceYStart As Integer
+        SetRegionLabel(StartBp, Interval)
+        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.SmoothSignal, Interval)
+        Dim PlaceYAffected As Integer
+        Dim PlaceYUnaffected As Integer
 
         ' Signal 2 sits on the middle line, and each unit is one guide step up or down.
-        PlaceYCenter = 10 + HeightIndividual \ 2
+        PlaceYAffected = 10 + HeightIndividual \ 2
         If chkSeparatePanel.Checked = False Then
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual
         Else
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
         End If
 
 
@@ -1580,21 +1579,21 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
         ' Deduplicated by pixel row, as in Log2Ratio, because the signal is continuous.
-        ReDim ArraySmoothStart(HeigthImage)
+        ReDim ArraySmoothSignal(HeigthImage)
         If rdoCNVOnly.Checked Then
             'draw the CNVs.
             For Individual = 0 To NumberOfFiles - 1
                 If OverLay(Individual) = False Then
-                    CleanArray(ArraySmoothStart)
+                    CleanArray(ArraySmoothSignal)
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
 
                     For i = StartPointPlace To Endplace
@@ -1604,12 +1603,12 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                     Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                                 End If
@@ -1629,23 +1628,23 @@ Public Class CNVViewerWindow
             'draw the SNPs.
             For Individual = 0 To NumberOfFiles - 1
                 If OverLay(Individual) = False Then
-                    CleanArray(ArraySmoothStart)
+                    CleanArray(ArraySmoothSignal)
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
                     For i = StartPointPlace To Endplace
 
                         Try
                             'get the location of the point on the image.
                             If CNVs(CurrentChromosome)(i).IsASNP Then
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                     Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                                 End If
@@ -1664,21 +1663,21 @@ Public Class CNVViewerWindow
         Else
             For Individual = 0 To NumberOfFiles - 1
                 If OverLay(Individual) = False Then
-                    CleanArray(ArraySmoothStart)
+                    CleanArray(ArraySmoothSignal)
                     If Status(Individual) Then
-                        StartPlace = PlaceYCenter
+                        PlaceY = PlaceYAffected
                     Else
-                        StartPlace = PlaceYStart
+                        PlaceY = PlaceYUnaffected
                     End If
                     For i = StartPointPlace To Endplace
                         Try
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                             'Draw the change point.
-                            If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                            If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                 Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, PenChromosome)
 
                             End If
@@ -1697,12 +1696,12 @@ Public Class CNVViewerWindow
             ' Same overlay rules as CNState; the black copy goes PanelOffset rows away into the
             ' "Selected" panel.
             If OverLay(Individual) Then
-                CleanArray(ArraySmoothStart)
+                CleanArray(ArraySmoothSignal)
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
+                    PlaceY = PlaceYAffected
                     PanelOffset = HeightIndividual
                 Else
-                    StartPlace = PlaceYStart
+                    PlaceY = PlaceYUnaffected
                     PanelOffset = 0 - HeightIndividual
                 End If
                 If rdoCNVOnly.Checked Then
@@ -1713,12 +1712,12 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                    If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                         Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
                                         Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
@@ -1738,12 +1737,12 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP = False Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                    If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                         Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
@@ -1765,12 +1764,12 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                    If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                         Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
                                         Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
@@ -1789,12 +1788,12 @@ Public Class CNVViewerWindow
                                 If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                     'get the location of the point on the image.
-                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                    PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                     'Draw the change point.
-                                    If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                    If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                        ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                        ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                         Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                     End If
@@ -1814,12 +1813,12 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                     Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
                                     Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
@@ -1835,12 +1834,12 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * ((CType(CNVs(CurrentChromosome)(i), CNV).SmoothSignal(Individual) - 2))))
 
                                 'Draw the change point.
-                                If ArraySmoothStart(PlaceOnImage.Y) <> PlaceOnImage.X Then
+                                If ArraySmoothSignal(PlaceOnImage.Y) <> PlaceOnImage.X Then
 
-                                    ArraySmoothStart(PlaceOnImage.Y) = PlaceOnImage.X
+                                    ArraySmoothSignal(PlaceOnImage.Y) = PlaceOnImage.X
                                     Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
 
                                 End If
@@ -1883,10 +1882,10 @@ Public Class CNVViewerWindow
         Dim HeigthImage, HeightIndividual As Integer
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
-        Dim Interval_Number As Integer
+        Dim Interval As Integer
         Dim UpLine, PlaceOnImage, DownLine As Point
         Dim PanelOffset As Integer
-        Dim StartPlace As Integer
+        Dim PlaceY As Integer
         Dim StartPointPlace As Integer
         Dim SearchCNV As New BinarySearchByPlace
 
@@ -1915,30 +1914,30 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndBp - StartBp
+            Interval = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
-                Interval_Number = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
             Else
-                Interval_Number = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
             End If
 
         End If
-        SetRegionLabel(StartBp, Interval_Number)
-        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.LOH, Interval_Number)
-        Dim PlaceYCenter As Integer
-        Dim PlaceYStart As Integer
+        SetRegionLabel(StartBp, Interval)
+        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.LOH, Interval)
+        Dim PlaceYAffected As Integer
+        Dim PlaceYUnaffected As Integer
 
         ' The LOH rows sit on the guide lines of a 3-step panel. Value 0 is on the lower line, two
         ' thirds down and labelled " N", and value 1 is one step above, labelled " Y". Example:
         ' HeightIndividual 115 gives a baseline at 10 + 76 = 86 and VerticalScale about 38.33, so
         ' value 1 lands at 48.
-        PlaceYCenter = 10 + HeightIndividual * 2 \ 3
+        PlaceYAffected = 10 + HeightIndividual * 2 \ 3
         If chkSeparatePanel.Checked = False Then
-            PlaceYStart = 10 + HeightIndividual * 2 \ 3 + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual * 2 \ 3 + HeightIndividual
         Else
-            PlaceYStart = 10 + HeightIndividual * 2 \ 3 + HeightIndividual + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual * 2 \ 3 + HeightIndividual + HeightIndividual
         End If
 
 
@@ -1946,21 +1945,21 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval, StartBp)
 
         Dim PenChromosome As Color = Color.Black
 
         For Individual = 0 To NumberOfFiles - 1
             If OverLay(Individual) = False Then
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
+                    PlaceY = PlaceYAffected
                 Else
-                    StartPlace = PlaceYStart
+                    PlaceY = PlaceYUnaffected
                 End If
                 ' UpLine and DownLine each hold one row's Y and the last X drawn in it. A marker
                 ' whose Y falls on neither row is skipped, so only values 0 and 1 appear.
-                UpLine = New Point(0, StartPlace)
-                DownLine = New Point(0, StartPlace - CInt(VerticalScale * (1)))
+                UpLine = New Point(0, PlaceY)
+                DownLine = New Point(0, PlaceY - CInt(VerticalScale * (1)))
                 For i = StartPointPlace To Endplace
 
                     ' SNP markers only; the value is read through the SNP type.
@@ -1968,7 +1967,7 @@ Public Class CNVViewerWindow
                         Try
 
                             'get the location of the point on the image.
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                             'Draw the change point.
                             If PlaceOnImage.Y = UpLine.Y Then
@@ -2005,15 +2004,15 @@ Public Class CNVViewerWindow
         For Individual = 0 To NumberOfFiles - 1
             If OverLay(Individual) Then
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
+                    PlaceY = PlaceYAffected
                     PanelOffset = HeightIndividual
                 Else
-                    StartPlace = PlaceYStart
+                    PlaceY = PlaceYUnaffected
                     PanelOffset = 0 - HeightIndividual
                 End If
 
-                UpLine = New Point(0, StartPlace)
-                DownLine = New Point(0, StartPlace - CInt(VerticalScale * (1)))
+                UpLine = New Point(0, PlaceY)
+                DownLine = New Point(0, PlaceY - CInt(VerticalScale * (1)))
 
                 If chkSeparatePanel.Checked Then
                     For i = StartPointPlace To Endplace
@@ -2022,7 +2021,7 @@ Public Class CNVViewerWindow
                             Try
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                                 'Draw the change point.
                                 If PlaceOnImage.Y = UpLine.Y Then
@@ -2064,7 +2063,7 @@ Public Class CNVViewerWindow
                             If CNVs(CurrentChromosome)(i).IsASNP Then
 
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOH(Individual))))
 
                                 'Draw the change point.
                                 If PlaceOnImage.Y = UpLine.Y Then
@@ -2099,17 +2098,17 @@ Public Class CNVViewerWindow
         ' The "Show linked" slot: LOHMask drawn on the affected panel in the overlay colour, with
         ' a black copy one panel down when the separate panel is on.
         If OverLay(OverLay.GetUpperBound(0)) Then
-            StartPlace = PlaceYCenter
+            PlaceY = PlaceYAffected
             PanelOffset = HeightIndividual
-            UpLine = New Point(0, StartPlace)
-            DownLine = New Point(0, StartPlace - CInt(VerticalScale * (1)))
+            UpLine = New Point(0, PlaceY)
+            DownLine = New Point(0, PlaceY - CInt(VerticalScale * (1)))
 
             If chkSeparatePanel.Checked Then
                 For i = StartPointPlace To Endplace
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
                         If PlaceOnImage.Y = UpLine.Y Then
@@ -2158,7 +2157,7 @@ Public Class CNVViewerWindow
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
-                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
+                        PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - (VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).LOHMask)))
 
                         'Draw the change point.
                         If PlaceOnImage.Y = UpLine.Y Then
@@ -2227,11 +2226,11 @@ Public Class CNVViewerWindow
         Dim HeigthImage, HeightIndividual As Integer
         Dim WidthImage, WidthIndividual As Integer
         Dim VerticalScale As Single, HorizontalScale As Single
-        Dim Interval_Number As Integer
-        Dim StartPlace As Integer
+        Dim Interval As Integer
+        Dim PlaceY As Integer
         Dim ArrayOfPixels() As Integer
         Dim PlaceOnImage As Point
-        Dim StartPlace2 As Integer
+        Dim PanelOffset As Integer
         Dim StartPointPlace As Integer
         Dim SearchCNV As New BinarySearchByPlace
 
@@ -2260,28 +2259,28 @@ Public Class CNVViewerWindow
         End If
 
         If IsZoomed Then
-            Interval_Number = EndBp - StartBp
+            Interval = EndBp - StartBp
         Else
 
             If chkFullSpan.Checked = False Then
-                Interval_Number = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(CurrentChromosome)(CNVs(CurrentChromosome).GetUpperBound(0)).ChromosomePosition
             Else
-                Interval_Number = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
+                Interval = CNVs(1)(CNVs(1).GetUpperBound(0)).ChromosomePosition
             End If
 
         End If
-        SetRegionLabel(StartBp, Interval_Number)
-        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.AlleleDifference, Interval_Number)
+        SetRegionLabel(StartBp, Interval)
+        SetValues(HeigthImage, HeightIndividual, WidthImage, WidthIndividual, VerticalScale, HorizontalScale, ViewType.AlleleDifference, Interval)
 
-        Dim PlaceYCenter As Integer
-        Dim PlaceYStart As Integer
+        Dim PlaceYAffected As Integer
+        Dim PlaceYUnaffected As Integer
 
         ' Allele difference 0 sits on the middle line, and positive values plot upward.
-        PlaceYCenter = 10 + HeightIndividual \ 2
+        PlaceYAffected = 10 + HeightIndividual \ 2
         If chkSeparatePanel.Checked = False Then
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual
         Else
-            PlaceYStart = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
+            PlaceYUnaffected = 10 + HeightIndividual \ 2 + HeightIndividual + HeightIndividual
         End If
 
 
@@ -2289,7 +2288,7 @@ Public Class CNVViewerWindow
         Databtm = New Bitmap(WidthImage, HeigthImage, Imaging.PixelFormat.Format32bppArgb)
         g = Graphics.FromImage(Databtm)
         g.Clear(Color.White)
-        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval_Number, StartBp)
+        SetImageBoxes(g, WidthIndividual, HeightIndividual, chkSeparatePanel.Checked, Interval, StartBp)
 
 
         ' Deduplicated by pixel row, as in Log2Ratio.
@@ -2300,17 +2299,17 @@ Public Class CNVViewerWindow
             If OverLay(Individual) = False Then
                 CleanArray(ArrayOfPixels)
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
+                    PlaceY = PlaceYAffected
 
                 Else
-                    StartPlace = PlaceYStart
+                    PlaceY = PlaceYUnaffected
                 End If
                 For i = StartPointPlace To Endplace
 
                     If CNVs(CurrentChromosome)(i).IsASNP Then
                         'get the location of the point on the image.
                         Try
-                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
+                            PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
 
                             'Draw the change point.
                             If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2332,23 +2331,23 @@ Public Class CNVViewerWindow
 
         'Overlay one prheral for comparison.
         For Individual = 0 To NumberOfFiles - 1
-            ' StartPlace2 plays the part of PanelOffset: the black copy goes one panel down for
-            ' affected and one panel up for unaffected, into the "Selected" panel.
+            ' PanelOffset sends the black copy one panel down for affected and one panel up for
+            ' unaffected, into the "Selected" panel.
             If OverLay(Individual) Then
                 CleanArray(ArrayOfPixels)
                 If Status(Individual) Then
-                    StartPlace = PlaceYCenter
-                    StartPlace2 = HeightIndividual
+                    PlaceY = PlaceYAffected
+                    PanelOffset = HeightIndividual
                 Else
-                    StartPlace = PlaceYStart
-                    StartPlace2 = 0 - HeightIndividual
+                    PlaceY = PlaceYUnaffected
+                    PanelOffset = 0 - HeightIndividual
                 End If
                 If chkSeparatePanel.Checked Then
                     For i = StartPointPlace To Endplace
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
@@ -2356,7 +2355,7 @@ Public Class CNVViewerWindow
                                     ArrayOfPixels(PlaceOnImage.Y) = PlaceOnImage.X
 
                                     Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y, OverLayColour)
-                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + StartPlace2, PenChromosome)
+                                    Databtm.SetPixel(PlaceOnImage.X, PlaceOnImage.Y + PanelOffset, PenChromosome)
 
                                 End If
                             Catch ex As Exception
@@ -2369,7 +2368,7 @@ Public Class CNVViewerWindow
                         If CNVs(CurrentChromosome)(i).IsASNP Then
                             Try
                                 'get the location of the point on the image.
-                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), StartPlace - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
+                                PlaceOnImage = New Point((20 + HorizontalScale * (CNVs(CurrentChromosome)(i).ChromosomePosition - StartBp)), PlaceY - CInt(VerticalScale * (CType(CNVs(CurrentChromosome)(i), SNP).AlleleDifference(Individual))))
 
                                 'Draw the change point.
                                 If ArrayOfPixels(PlaceOnImage.Y) <> PlaceOnImage.X Then
