@@ -2967,19 +2967,19 @@ Public Class CNVViewerWindow
     ''' selection.
     ''' </summary>
     Private Sub p1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles p1.MouseUp
-        Dim ThisDown As Integer
+        Dim thispoint As Integer
         If MouseIsDown Then
             MouseUpHere = e.X
             MouseIsDown = False
 
             If e.X < 20 Then
-                ThisDown = 20
+                thispoint = 20
             ElseIf e.X > p1.Width - 29 Then
-                ThisDown = p1.Width - 29
+                thispoint = p1.Width - 29
             Else
-                ThisDown = e.X
+                thispoint = e.X
             End If
-            MouseUpHere = ThisDown
+            MouseUpHere = thispoint
 
             gpExportOptions.Enabled = True
 
