@@ -975,7 +975,6 @@ Public Class CNViewerData
         For j As Integer = 1 To 25
             current = 0
             If CCDSData(j) IsNot Nothing AndAlso CCDSData(j).Length > 0 Then
-                MinimumSize = Nothing
                 ReDim working(CCDSData(j).GetUpperBound(0))
                 working(0) = CCDSData(j)(0)
                 For i As Integer = 1 To working.GetUpperBound(0)
