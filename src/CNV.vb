@@ -12,7 +12,7 @@ Public Class CNV
     Private ThisIsASNP As Boolean
 
     ''' <summary>
-    ''' Fills sample 0 from this row. The constructor at 311 only sizes the arrays.
+    ''' Fills sample 0 from this row. The other constructor only sizes the arrays.
     ''' </summary>
     Friend Sub New(ByVal items() As String, ByVal indexes As Structures.Fields, ByVal Count As Integer)
         ThisProbeSet = items(indexes.probeset)
